@@ -1,0 +1,163 @@
+Namespace AlviLor
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class ZMToPlainWizard
+#Region "Windows 窗体设计器生成的代码 "
+    '在控件失效前释放
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing Then
+                If Not (components Is Nothing) Then
+                    components.Dispose()
+                End If
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+    'Windows 窗体设计器需要它
+    Private components As System.ComponentModel.IContainer
+    '注意: 以下过程是 Windows 窗体设计器所必需的
+    '可以使用 Windows 窗体设计器修改它。
+    '不要使用代码编辑器修改它。
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ZMToPlainWizard))
+        Me.MainWizard = New ETwizard.Wizard
+        Me.DetailPage = New ETwizard.WizardPage
+        Me.cmdResultShape = New System.Windows.Forms.Button
+        Me.txtResult = New System.Windows.Forms.TextBox
+        Me.cmbLay = New System.Windows.Forms.ComboBox
+        Me.labS1 = New System.Windows.Forms.Label
+        Me.labS0 = New System.Windows.Forms.Label
+        Me.MainWizard.SuspendLayout()
+        Me.DetailPage.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'MainWizard
+        '
+        Me.MainWizard.Controls.Add(Me.DetailPage)
+        Me.MainWizard.HelpTitle = "转换Shape类型"
+        Me.MainWizard.Location = New System.Drawing.Point(12, 12)
+        Me.MainWizard.MaximumSize = New System.Drawing.Size(460, 290)
+        Me.MainWizard.MinimumSize = New System.Drawing.Size(460, 290)
+        Me.MainWizard.Name = "Wizard1"
+        Me.MainWizard.Pages.Add(Me.DetailPage)
+        Me.MainWizard.Size = New System.Drawing.Size(460, 290)
+        Me.MainWizard.StartItemIndex = 0
+        Me.MainWizard.TabIndex = 0
+        '
+        'DetailPage
+        '
+        Me.DetailPage.BackEnabled = True
+        Me.DetailPage.Controls.Add(Me.cmdResultShape)
+        Me.DetailPage.Controls.Add(Me.txtResult)
+        Me.DetailPage.Controls.Add(Me.cmbLay)
+        Me.DetailPage.Controls.Add(Me.labS1)
+        Me.DetailPage.Controls.Add(Me.labS0)
+        Me.DetailPage.FinishEnabled = True
+        Me.DetailPage.HelpText = "请设置转换类型。"
+        Me.DetailPage.Location = New System.Drawing.Point(0, 50)
+        Me.DetailPage.Name = "WizardPage1"
+        Me.DetailPage.NextEnabled = False
+        Me.DetailPage.Size = New System.Drawing.Size(285, 200)
+        Me.DetailPage.TabIndex = 21
+        Me.DetailPage.TabStop = False
+        '
+        'cmdResultShape
+        '
+        Me.cmdResultShape.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdResultShape.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdResultShape.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdResultShape.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdResultShape.Image = CType(resources.GetObject("cmdResultShape.Image"), System.Drawing.Image)
+        Me.cmdResultShape.Location = New System.Drawing.Point(244, 140)
+        Me.cmdResultShape.Name = "cmdResultShape"
+        Me.cmdResultShape.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdResultShape.Size = New System.Drawing.Size(25, 21)
+        Me.cmdResultShape.TabIndex = 19
+        Me.cmdResultShape.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.cmdResultShape.UseVisualStyleBackColor = False
+        Me.cmdResultShape.Visible = False
+        '
+        'txtResult
+        '
+        Me.txtResult.AcceptsReturn = True
+        Me.txtResult.BackColor = System.Drawing.SystemColors.Window
+        Me.txtResult.Cursor = System.Windows.Forms.Cursors.IBeam
+        Me.txtResult.Enabled = False
+        Me.txtResult.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txtResult.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.txtResult.Location = New System.Drawing.Point(18, 140)
+        Me.txtResult.MaxLength = 0
+        Me.txtResult.Name = "txtResult"
+        Me.txtResult.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.txtResult.Size = New System.Drawing.Size(220, 20)
+        Me.txtResult.TabIndex = 18
+        Me.txtResult.Visible = False
+        '
+        'cmbLay
+        '
+        Me.cmbLay.BackColor = System.Drawing.SystemColors.Window
+        Me.cmbLay.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmbLay.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbLay.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmbLay.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.cmbLay.Location = New System.Drawing.Point(18, 60)
+        Me.cmbLay.Name = "cmbLay"
+        Me.cmbLay.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmbLay.Size = New System.Drawing.Size(251, 22)
+        Me.cmbLay.TabIndex = 17
+        '
+        'labS1
+        '
+        Me.labS1.BackColor = System.Drawing.SystemColors.Control
+        Me.labS1.Cursor = System.Windows.Forms.Cursors.Default
+        Me.labS1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.labS1.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.labS1.Location = New System.Drawing.Point(15, 105)
+        Me.labS1.Name = "labS1"
+        Me.labS1.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.labS1.Size = New System.Drawing.Size(254, 17)
+        Me.labS1.TabIndex = 16
+        Me.labS1.Text = "转换The spatial reference is the same as the output feature."
+        Me.labS1.Visible = False
+        '
+        'labS0
+        '
+        Me.labS0.BackColor = System.Drawing.SystemColors.Control
+        Me.labS0.Cursor = System.Windows.Forms.Cursors.Default
+        Me.labS0.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.labS0.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.labS0.Location = New System.Drawing.Point(15, 25)
+        Me.labS0.Name = "labS0"
+        Me.labS0.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.labS0.Size = New System.Drawing.Size(220, 17)
+        Me.labS0.TabIndex = 15
+        Me.labS0.Text = "转换When checked, feature with M will be exported"
+        '
+        'ZMToPlainWizard
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(484, 308)
+        Me.Controls.Add(Me.MainWizard)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.KeyPreview = True
+        Me.Name = "ZMToPlainWizard"
+        Me.Text = "转换Shape类型"
+        Me.MainWizard.ResumeLayout(False)
+        Me.DetailPage.ResumeLayout(False)
+        Me.DetailPage.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents MainWizard As ETwizard.Wizard
+    Friend WithEvents DetailPage As ETwizard.WizardPage
+    Public WithEvents cmdResultShape As System.Windows.Forms.Button
+    Public WithEvents txtResult As System.Windows.Forms.TextBox
+    Public WithEvents cmbLay As System.Windows.Forms.ComboBox
+    Public WithEvents labS1 As System.Windows.Forms.Label
+    Public WithEvents labS0 As System.Windows.Forms.Label
+#End Region
+End Class
+End Namespace

@@ -1,0 +1,34 @@
+Imports ESRI.ArcGIS.ArcMapUI
+Imports AlviLor
+
+Namespace GeoTools
+''' <summary>
+''' Shared add-in state. MxApplication must be set before ET_GetTinLayer runs. CommandForm is
+''' created when the module is first used.
+''' </summary>
+Module AppState
+
+    Public MxApplication As IMxApplication
+    Public CommandForm As frmETGWCommand = New frmETGWCommand()
+    Public IsActive As Boolean = False
+
+    Friend Structure ClassInfo
+        Public className As String
+        Public baseName As String
+        Public fullName As String
+        Public locationPath As String
+        Public locationCategory As String
+        Public locationWritable As Boolean
+        Public classExists As Boolean
+        Public classReplace As Boolean
+        Public classValid As Boolean
+    End Structure
+
+    Friend Structure WorkspaceInfo
+        Public wsName As String
+        Public wsCategory As String
+        Public wsValid As Boolean
+    End Structure
+
+End Module
+End Namespace
