@@ -138,7 +138,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property HasM As Boolean
     End Interface
 
-    Public Class GPMessages
+    Partial Public Class GPMessages
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPMessages
 
         Public Function GetMessage(Index As Integer) As IGPMessage Implements Global.ESRI.ArcGIS.Geodatabase.IGPMessages.GetMessage
@@ -167,7 +167,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits GPMessages
     End Class
 
-    Public Class Fields
+    Partial Public Class Fields
         Implements Global.ESRI.ArcGIS.Geodatabase.IFields, Global.ESRI.ArcGIS.Geodatabase.IFieldsEdit, Global.ESRI.ArcGIS.esriSystem.IClone
 
         Public ReadOnly Property FieldCount As Integer Implements Global.ESRI.ArcGIS.Geodatabase.IFields.FieldCount
@@ -212,7 +212,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits Fields
     End Class
 
-    Public Class Field
+    Partial Public Class Field
         Implements Global.ESRI.ArcGIS.Geodatabase.IField, Global.ESRI.ArcGIS.Geodatabase.IFieldEdit, Global.ESRI.ArcGIS.esriSystem.IClone, Global.ESRI.ArcGIS.Geodatabase.IGPValue
 
         Public ReadOnly Property Name As String Implements Global.ESRI.ArcGIS.Geodatabase.IField.Name
@@ -269,7 +269,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits Field
     End Class
 
-    Public Class FieldType
+    Partial Public Class FieldType
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPDataType
 
     End Class
@@ -278,7 +278,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits FieldType
     End Class
 
-    Public Class DEFeatureClassType
+    Partial Public Class DEFeatureClassType
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPDataType
 
     End Class
@@ -287,7 +287,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits DEFeatureClassType
     End Class
 
-    Public Class DEFeatureClass
+    Partial Public Class DEFeatureClass
         Implements Global.ESRI.ArcGIS.Geodatabase.IDEFeatureClass, Global.ESRI.ArcGIS.Geodatabase.IDETable, Global.ESRI.ArcGIS.Geodatabase.IDataElement, Global.ESRI.ArcGIS.Geodatabase.IGPValue, Global.ESRI.ArcGIS.esriSystem.IClone
 
         Public Property ShapeType As ESRI.ArcGIS.Geometry.esriGeometryType Implements Global.ESRI.ArcGIS.Geodatabase.IDEFeatureClass.ShapeType
@@ -344,7 +344,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits DEFeatureClass
     End Class
 
-    Public Class DEWorkspaceType
+    Partial Public Class DEWorkspaceType
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPDataType
 
     End Class
@@ -353,7 +353,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits DEWorkspaceType
     End Class
 
-    Public Class DEWorkspace
+    Partial Public Class DEWorkspace
         Implements Global.ESRI.ArcGIS.Geodatabase.IDataElement, Global.ESRI.ArcGIS.Geodatabase.IGPValue, Global.ESRI.ArcGIS.esriSystem.IClone
 
         Public Function IsEmpty() As Boolean Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.IsEmpty
@@ -374,7 +374,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits DEWorkspace
     End Class
 
-    Public Class DEBrowseOptions
+    Partial Public Class DEBrowseOptions
         Implements Global.ESRI.ArcGIS.Geodatabase.IDEBrowseOptions
 
     End Class

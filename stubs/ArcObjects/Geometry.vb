@@ -171,7 +171,7 @@ Namespace ESRI.ArcGIS.Geometry
         Function ReturnDistance(other As IGeometry) As Double
     End Interface
 
-    Public Class Point
+    Partial Public Class Point
         Implements Global.ESRI.ArcGIS.Geometry.IPoint, Global.ESRI.ArcGIS.Geometry.IGeometry, Global.ESRI.ArcGIS.Geometry.IZAware, Global.ESRI.ArcGIS.Geometry.IMAware, Global.ESRI.ArcGIS.Geometry.IProximityOperator, Global.ESRI.ArcGIS.esriSystem.IClone
 
         Public ReadOnly Property X As Double Implements Global.ESRI.ArcGIS.Geometry.IPoint.X
@@ -250,7 +250,7 @@ Namespace ESRI.ArcGIS.Geometry
         Inherits Point
     End Class
 
-    Public Class Multipoint
+    Partial Public Class Multipoint
         Implements Global.ESRI.ArcGIS.Geometry.IPointCollection, Global.ESRI.ArcGIS.Geometry.IMultipoint, Global.ESRI.ArcGIS.Geometry.IGeometry, Global.ESRI.ArcGIS.Geometry.IZAware, Global.ESRI.ArcGIS.Geometry.IMAware, Global.ESRI.ArcGIS.Geometry.IProximityOperator, Global.ESRI.ArcGIS.esriSystem.IClone
 
         Public ReadOnly Property PointCount As Integer Implements Global.ESRI.ArcGIS.Geometry.IPointCollection.PointCount
@@ -317,7 +317,7 @@ Namespace ESRI.ArcGIS.Geometry
         Inherits Multipoint
     End Class
 
-    Public Class Polyline
+    Partial Public Class Polyline
         Implements Global.ESRI.ArcGIS.Geometry.IPolyline, Global.ESRI.ArcGIS.Geometry.IPointCollection, Global.ESRI.ArcGIS.Geometry.ISegmentCollection, Global.ESRI.ArcGIS.Geometry.IGeometryCollection, Global.ESRI.ArcGIS.Geometry.IGeometry, Global.ESRI.ArcGIS.Geometry.IZAware, Global.ESRI.ArcGIS.Geometry.IMAware, Global.ESRI.ArcGIS.Geometry.IProximityOperator, Global.ESRI.ArcGIS.esriSystem.IClone
 
         Public ReadOnly Property IsEmpty As Boolean Implements Global.ESRI.ArcGIS.Geometry.IPolyline.IsEmpty, Global.ESRI.ArcGIS.Geometry.IGeometry.IsEmpty
@@ -444,7 +444,7 @@ Namespace ESRI.ArcGIS.Geometry
         Inherits Polyline
     End Class
 
-    Public Class Polygon
+    Partial Public Class Polygon
         Implements Global.ESRI.ArcGIS.Geometry.IPolygon, Global.ESRI.ArcGIS.Geometry.IPolygon4, Global.ESRI.ArcGIS.Geometry.IPointCollection, Global.ESRI.ArcGIS.Geometry.ISegmentCollection, Global.ESRI.ArcGIS.Geometry.IGeometryCollection, Global.ESRI.ArcGIS.Geometry.IGeometry, Global.ESRI.ArcGIS.Geometry.IArea, Global.ESRI.ArcGIS.Geometry.IRelationalOperator, Global.ESRI.ArcGIS.Geometry.IZAware, Global.ESRI.ArcGIS.Geometry.IMAware, Global.ESRI.ArcGIS.Geometry.IProximityOperator, Global.ESRI.ArcGIS.esriSystem.IClone
 
         Public ReadOnly Property IsEmpty As Boolean Implements Global.ESRI.ArcGIS.Geometry.IPolygon.IsEmpty, Global.ESRI.ArcGIS.Geometry.IPolygon4.IsEmpty, Global.ESRI.ArcGIS.Geometry.IGeometry.IsEmpty
@@ -583,7 +583,7 @@ Namespace ESRI.ArcGIS.Geometry
         Inherits Polygon
     End Class
 
-    Public Class GeometryBag
+    Partial Public Class GeometryBag
         Implements Global.ESRI.ArcGIS.Geometry.IGeometryBag, Global.ESRI.ArcGIS.Geometry.IGeometryCollection, Global.ESRI.ArcGIS.Geometry.IGeometry
 
         Public ReadOnly Property GeometryCount As Integer Implements Global.ESRI.ArcGIS.Geometry.IGeometryCollection.GeometryCount

@@ -108,7 +108,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         ReadOnly Property SpatialReference As ESRI.ArcGIS.Geometry.ISpatialReference
     End Interface
 
-    Public Class GPUtilities
+    Partial Public Class GPUtilities
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities
 
         Public Function InternalValidate(paramInfo As ESRI.ArcGIS.esriSystem.IArray, paramvalues As ESRI.ArcGIS.esriSystem.IArray, updateValues As Boolean, validateDataTypes As Boolean, envMgr As IGPEnvironmentManager) As ESRI.ArcGIS.Geodatabase.IGPMessages Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities.InternalValidate
@@ -149,7 +149,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPUtilities
     End Class
 
-    Public Class DEUtilities
+    Partial Public Class DEUtilities
         Implements Global.ESRI.ArcGIS.Geoprocessing.IDEUtilities
 
         Public WriteOnly Property RefreshCatalogParent As Boolean Implements Global.ESRI.ArcGIS.Geoprocessing.IDEUtilities.RefreshCatalogParent
@@ -172,7 +172,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits DEUtilities
     End Class
 
-    Public Class GPParameter
+    Partial Public Class GPParameter
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit, Global.ESRI.ArcGIS.Geoprocessing.IGPParameter
 
         Public WriteOnly Property DataType As ESRI.ArcGIS.Geodatabase.IGPDataType Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.DataType
@@ -251,7 +251,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPParameter
     End Class
 
-    Public Class GPValueTableType
+    Partial Public Class GPValueTableType
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTableType, Global.ESRI.ArcGIS.Geodatabase.IGPDataType
 
         Public Sub AddDataType(DataType As ESRI.ArcGIS.Geodatabase.IGPDataType, Name As String, Width As Integer, Domain As ESRI.ArcGIS.Geodatabase.IGPDomain) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTableType.AddDataType
@@ -264,7 +264,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPValueTableType
     End Class
 
-    Public Class GPValueTable
+    Partial Public Class GPValueTable
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTable, Global.ESRI.ArcGIS.Geodatabase.IGPValue
 
         Public Sub AddDataType(DataType As ESRI.ArcGIS.Geodatabase.IGPDataType) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTable.AddDataType
@@ -295,7 +295,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPValueTable
     End Class
 
-    Public Class GPFeatureLayerType
+    Partial Public Class GPFeatureLayerType
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPDataType
 
     End Class
@@ -304,7 +304,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPFeatureLayerType
     End Class
 
-    Public Class GPFeatureLayer
+    Partial Public Class GPFeatureLayer
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue
 
         Public Function IsEmpty() As Boolean Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.IsEmpty
@@ -321,7 +321,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPFeatureLayer
     End Class
 
-    Public Class GPFeatureClassDomain
+    Partial Public Class GPFeatureClassDomain
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPFeatureClassDomain, Global.ESRI.ArcGIS.Geodatabase.IGPDomain
 
         Public Sub AddType(shapeType As ESRI.ArcGIS.Geometry.esriGeometryType) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPFeatureClassDomain.AddType
@@ -334,7 +334,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPFeatureClassDomain
     End Class
 
-    Public Class GPFieldDomain
+    Partial Public Class GPFieldDomain
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPFieldDomain, Global.ESRI.ArcGIS.Geodatabase.IGPDomain
 
         Public Sub AddType(FieldType As ESRI.ArcGIS.Geodatabase.esriFieldType) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPFieldDomain.AddType
@@ -347,7 +347,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPFieldDomain
     End Class
 
-    Public Class GPCodedValueDomain
+    Partial Public Class GPCodedValueDomain
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPCodedValueDomain, Global.ESRI.ArcGIS.Geodatabase.IGPDomain
 
         Public Sub AddStringCode(Value As String, Name As String) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPCodedValueDomain.AddStringCode
@@ -360,7 +360,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPCodedValueDomain
     End Class
 
-    Public Class GPStringType
+    Partial Public Class GPStringType
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPDataType
 
     End Class
@@ -369,7 +369,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPStringType
     End Class
 
-    Public Class GPString
+    Partial Public Class GPString
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue
 
         Public Function IsEmpty() As Boolean Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.IsEmpty
@@ -386,7 +386,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPString
     End Class
 
-    Public Class GPDoubleType
+    Partial Public Class GPDoubleType
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPDataType
 
     End Class
@@ -395,7 +395,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPDoubleType
     End Class
 
-    Public Class GPDouble
+    Partial Public Class GPDouble
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue
 
         Public Function IsEmpty() As Boolean Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.IsEmpty
@@ -412,7 +412,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPDouble
     End Class
 
-    Public Class GPBooleanType
+    Partial Public Class GPBooleanType
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPDataType
 
     End Class
@@ -421,7 +421,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPBooleanType
     End Class
 
-    Public Class GPBoolean
+    Partial Public Class GPBoolean
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPBoolean, Global.ESRI.ArcGIS.Geodatabase.IGPValue
 
         Public ReadOnly Property Value As Boolean Implements Global.ESRI.ArcGIS.Geoprocessing.IGPBoolean.Value
@@ -444,7 +444,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPBoolean
     End Class
 
-    Public Class GPSpatialReferenceType
+    Partial Public Class GPSpatialReferenceType
         Implements Global.ESRI.ArcGIS.Geodatabase.IGPDataType
 
     End Class
@@ -453,7 +453,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPSpatialReferenceType
     End Class
 
-    Public Class GPSpatialReference
+    Partial Public Class GPSpatialReference
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPSpatialReference, Global.ESRI.ArcGIS.Geodatabase.IGPValue
 
         Public ReadOnly Property SpatialReference As ESRI.ArcGIS.Geometry.ISpatialReference Implements Global.ESRI.ArcGIS.Geoprocessing.IGPSpatialReference.SpatialReference

@@ -37,7 +37,7 @@ Namespace ESRI.ArcGIS.esriSystem
         Sub [Step]()
     End Interface
 
-    Public Class Array
+    Partial Public Class Array
         Implements Global.ESRI.ArcGIS.esriSystem.IArray
 
         Public ReadOnly Property Count As Integer Implements Global.ESRI.ArcGIS.esriSystem.IArray.Count
@@ -62,7 +62,7 @@ Namespace ESRI.ArcGIS.esriSystem
         Inherits Array
     End Class
 
-    Public Class UID
+    Partial Public Class UID
         Implements Global.ESRI.ArcGIS.esriSystem.IUID
 
         Public WriteOnly Property Value As Object Implements Global.ESRI.ArcGIS.esriSystem.IUID.Value
