@@ -28,10 +28,10 @@ Module Program
             Select Case args(0)
                 Case "-ThiessenPolys"
                     If values.Length < 4 Then Return 1
-                    Return -Thiessen(values(0), values(1), Num(values(2)), Num(values(3)))
+                    Return -Thiessen(values(0), values(1), Num(values(3)))
                 Case "-AggPolys"
                     If values.Length < 4 Then Return 1
-                    Return -Aggregate(values(0), values(1), Num(values(2)), Num(values(3)))
+                    Return -Aggregate(values(0), values(1), Num(values(3)))
                 Case "-Centerlines"
                     If values.Length < 5 Then Return 1
                     Return -Centerlines(values(0), values(1), Num(values(2)), Num(values(3)), Num(values(4)))
@@ -142,9 +142,9 @@ Module Program
 
     ''' <summary>
     ''' Thiessen polygons of the points, clipped to their extent grown by dBuffer; the cells of points that
-    ''' share an id are merged. dTolerance is the distance below which two points count as one.
+    ''' share an id are merged. (The point density value is not needed here.)
     ''' </summary>
-    Private Function Thiessen(inFile As String, outFile As String, dTolerance As Double, dBuffer As Double) As Integer
+    Private Function Thiessen(inFile As String, outFile As String, dBuffer As Double) As Integer
         Dim owners As New Dictionary(Of Coordinate, Integer)
         For Each item In ReadParts(inFile)
             For Each pts In item.Value
@@ -155,7 +155,6 @@ Module Program
         Next
         Dim builder As New VoronoiDiagramBuilder()
         builder.SetSites(owners.Keys.ToList())
-        builder.Tolerance = Math.Max(dTolerance, 0)
         Dim clip = New Envelope(owners.Keys)
         clip.ExpandBy(Math.Max(dBuffer, 0))
         builder.ClipEnvelope = clip
@@ -164,30 +163,23 @@ Module Program
         For i = 0 To diagram.NumGeometries - 1
             Dim cell = diagram.GetGeometryN(i)
             Dim site = CType(cell.UserData, Coordinate)
-            Dim id As Integer = 0
-            If Not owners.TryGetValue(site, id) Then id = NearestOwner(owners, site)
+            Dim id = owners(site)
             If Not cells.ContainsKey(id) Then cells.Add(id, New List(Of Geometry))
             cells(id).Add(cell)
         Next
         Return WriteShapes(outFile, cells.Select(Function(kv) New KeyValuePair(Of Integer, Geometry)(kv.Key, UnaryUnionOp.Union(kv.Value))))
     End Function
 
-    ''' <summary>The id of the input point nearest to a site that the tolerance moved.</summary>
-    Private Function NearestOwner(owners As Dictionary(Of Coordinate, Integer), site As Coordinate) As Integer
-        Return owners.OrderBy(Function(kv) kv.Key.Distance(site)).First().Value
-    End Function
-
     ''' <summary>
     ''' Merges polygons closer than dAggTol: the union of the polygons grown by half the tolerance, shrunk
-    ''' back by the same amount (mitred, so corners stay), simplified at dTolerance.
+    ''' back by the same amount (mitred, so corners stay). (The point density value is not needed here.)
     ''' </summary>
-    Private Function Aggregate(inFile As String, outFile As String, dTolerance As Double, dAggTol As Double) As Integer
+    Private Function Aggregate(inFile As String, outFile As String, dAggTol As Double) As Integer
         Dim shapes = ReadPolygons(inFile).Select(Function(kv) kv.Value).ToList()
         Dim params As New NetTopologySuite.Operation.Buffer.BufferParameters() With {
             .JoinStyle = NetTopologySuite.Operation.Buffer.JoinStyle.Mitre, .MitreLimit = 10}
         Dim merged = UnaryUnionOp.Union(shapes.Select(Function(g) g.Buffer(dAggTol / 2, params)).ToList())
         merged = merged.Buffer(-dAggTol / 2, params)
-        If dTolerance > 0 Then merged = NetTopologySuite.Simplify.TopologyPreservingSimplifier.Simplify(merged, dTolerance)
         Return WriteShapes(outFile, {New KeyValuePair(Of Integer, Geometry)(-1, merged)})
     End Function
 
