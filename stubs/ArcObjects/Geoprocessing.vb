@@ -25,12 +25,22 @@ Namespace ESRI.ArcGIS.Geoprocessing
     End Interface
 
     Public Interface IGeoProcessorSettings
-        ReadOnly Property OverwriteOutput As Boolean
+        Property OverwriteOutput As Boolean
     End Interface
 
     Public Interface IGPParameter
-        ReadOnly Property Value As ESRI.ArcGIS.Geodatabase.IGPValue
+        ReadOnly Property Name As String
         ReadOnly Property DisplayName As String
+        ReadOnly Property Value As ESRI.ArcGIS.Geodatabase.IGPValue
+        ReadOnly Property DataType As ESRI.ArcGIS.Geodatabase.IGPDataType
+        ReadOnly Property Direction As esriGPParameterDirection
+        ReadOnly Property ParameterType As esriGPParameterType
+        ReadOnly Property Domain As ESRI.ArcGIS.Geodatabase.IGPDomain
+        ReadOnly Property Enabled As Boolean
+        ReadOnly Property Altered As Boolean
+        ReadOnly Property HasBeenValidated As Boolean
+        ReadOnly Property ControlCLSID As ESRI.ArcGIS.esriSystem.UID
+        ReadOnly Property Category As String
     End Interface
 
     Public Interface IGPParameterEdit
@@ -43,6 +53,9 @@ Namespace ESRI.ArcGIS.Geoprocessing
         WriteOnly Property ParameterType As esriGPParameterType
         WriteOnly Property Domain As ESRI.ArcGIS.Geodatabase.IGPDomain
         WriteOnly Property ControlCLSID As ESRI.ArcGIS.esriSystem.UID
+        WriteOnly Property Altered As Boolean
+        WriteOnly Property HasBeenValidated As Boolean
+        WriteOnly Property Category As String
         Sub AddDependency(dependency As String)
     End Interface
 
@@ -108,39 +121,197 @@ Namespace ESRI.ArcGIS.Geoprocessing
         ReadOnly Property SpatialReference As ESRI.ArcGIS.Geometry.ISpatialReference
     End Interface
 
+    ''' <summary>The environment of a tool run: here only the overwrite setting.</summary>
+    Public Class GPEnvironmentManager
+        Implements IGPEnvironmentManager, IGeoProcessorSettings
+
+        Public Property OverwriteOutput As Boolean Implements IGeoProcessorSettings.OverwriteOutput
+
+    End Class
+
+    Public Class GPEnvironmentManagerClass
+        Inherits GPEnvironmentManager
+    End Class
+
+    ''' <summary>A variable (as in a model) wrapping a value; as a value it answers for the wrapped one.</summary>
+    Public Class GPVariable
+        Implements IGPVariable, IGPValue
+
+        Public Property Value As IGPValue Implements IGPVariable.Value
+
+        Public Function IsEmpty() As Boolean Implements IGPValue.IsEmpty
+            Return Value Is Nothing OrElse Value.IsEmpty()
+        End Function
+
+        Public Function GetAsText() As String Implements IGPValue.GetAsText
+            Return If(Value Is Nothing, "", Value.GetAsText())
+        End Function
+
+        Public Function SetAsText(text As String) As IGPMessage Implements IGPValue.SetAsText
+            Return Value.SetAsText(text)
+        End Function
+
+        Public Sub Empty() Implements IGPValue.Empty
+            Value.Empty()
+        End Sub
+
+    End Class
+
+    Public Class GPVariableClass
+        Inherits GPVariable
+    End Class
+
+    ''' <summary>Serves the tools' validation and reads their values: feature layers are shapefile paths.</summary>
     Partial Public Class GPUtilities
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities
 
+        ''' <summary>
+        ''' One message per parameter, aligned with paramInfo: an error when a required value is empty, an
+        ''' input feature layer does not exist, a value breaks its domain, or an output exists while
+        ''' OverwriteOutput is off; otherwise an empty informative message.
+        ''' </summary>
         Public Function InternalValidate(paramInfo As ESRI.ArcGIS.esriSystem.IArray, paramvalues As ESRI.ArcGIS.esriSystem.IArray, updateValues As Boolean, validateDataTypes As Boolean, envMgr As IGPEnvironmentManager) As ESRI.ArcGIS.Geodatabase.IGPMessages Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities.InternalValidate
-            Throw New NotImplementedException()
+            Dim messages As New GPMessages
+            Dim settings = TryCast(envMgr, IGeoProcessorSettings)
+            For i = 0 To paramInfo.Count - 1
+                Dim definition As IGPParameter = paramInfo.Element(i)
+                Dim parameter As IGPParameter = paramvalues.Element(i)
+                Dim value = UnpackGPValue(parameter)
+                messages.AddMessage("")
+                If value Is Nothing OrElse value.IsEmpty() Then
+                    If definition.ParameterType = esriGPParameterType.esriGPParameterTypeRequired Then
+                        messages.ReplaceError(i, 735, definition.DisplayName & ": Value is required")
+                    End If
+                ElseIf definition.Direction = esriGPParameterDirection.esriGPParameterDirectionOutput Then
+                    If Exists(value) AndAlso Not (settings IsNot Nothing AndAlso settings.OverwriteOutput) Then
+                        messages.ReplaceError(i, 725, definition.DisplayName & ": Dataset " & value.GetAsText() & " already exists")
+                    End If
+                Else
+                    ValidateInput(i, definition, value, paramInfo, paramvalues, messages)
+                End If
+                Dim validated = TryCast(parameter, GPParameter)
+                If validated IsNot Nothing Then validated.HasBeenValidated = True
+            Next
+            Return messages
         End Function
 
+        ''' <summary>Replaces message i with an error when an input value is missing on disk or breaks its domain.</summary>
+        Private Sub ValidateInput(i As Integer, definition As IGPParameter, value As IGPValue, paramInfo As IArray, paramvalues As IArray, messages As IGPMessages)
+            Dim text = value.GetAsText()
+            Dim layers As New List(Of IGPValue)
+            If TypeOf value Is GPFeatureLayer Then layers.Add(value)
+            Dim table = TryCast(value, GPValueTable)
+            If table IsNot Nothing Then
+                For row = 0 To table.RecordCount - 1
+                    Dim cell = table.GetValue(row, 0)
+                    If TypeOf cell Is GPFeatureLayer AndAlso Not cell.IsEmpty() Then layers.Add(cell)
+                Next
+            End If
+            For Each layer In layers
+                If Not Exists(layer) Then
+                    messages.ReplaceError(i, 732, definition.DisplayName & ": Dataset " & layer.GetAsText() & " does not exist or is not supported")
+                    Return
+                End If
+            Next
+
+            Dim shapeDomain = TryCast(definition.Domain, GPFeatureClassDomain)
+            If shapeDomain IsNot Nothing Then
+                Dim featureClass = OpenFeatureClass(text)
+                If featureClass IsNot Nothing AndAlso Not shapeDomain.ShapeTypes.Contains(featureClass.ShapeType) Then
+                    messages.ReplaceError(i, 366, definition.DisplayName & ": Invalid geometry type")
+                End If
+            End If
+
+            Dim codes = TryCast(definition.Domain, GPCodedValueDomain)
+            If codes IsNot Nothing AndAlso Not codes.Codes.Contains(text) Then
+                messages.ReplaceError(i, 800, definition.DisplayName & ": The value is not a member of " & String.Join(" | ", codes.Codes))
+            End If
+
+            ' A field value is checked in the feature class of the parameter it depends on.
+            Dim fieldDomain = TryCast(definition.Domain, GPFieldDomain)
+            Dim owner = TryCast(definition, GPParameter)
+            If fieldDomain IsNot Nothing AndAlso owner IsNot Nothing AndAlso owner.Dependencies.Count > 0 Then
+                For j = 0 To paramInfo.Count - 1
+                    If CType(paramInfo.Element(j), IGPParameter).Name = owner.Dependencies(0) Then
+                        Dim featureClass = OpenFeatureClass(UnpackGPValue(paramvalues.Element(j)).GetAsText())
+                        If featureClass Is Nothing Then Exit For
+                        Dim index = featureClass.FindField(text)
+                        If index = -1 Then
+                            messages.ReplaceError(i, 728, definition.DisplayName & ": Field " & text & " does not exist within table")
+                        ElseIf Not fieldDomain.FieldTypes.Contains(featureClass.Fields.Field(index).Type) Then
+                            messages.ReplaceError(i, 338, definition.DisplayName & ": Field " & text & " is not of a supported type")
+                        End If
+                        Exit For
+                    End If
+                Next
+            End If
+        End Sub
+
+        ''' <summary>A parameter gives its value, a variable its wrapped value, a value itself.</summary>
         Public Function UnpackGPValue(pValue As Object) As ESRI.ArcGIS.Geodatabase.IGPValue Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities.UnpackGPValue
-            Throw New NotImplementedException()
+            If TypeOf pValue Is IGPParameter Then pValue = CType(pValue, IGPParameter).Value
+            If TypeOf pValue Is IGPVariable Then pValue = CType(pValue, IGPVariable).Value
+            Return CType(pValue, IGPValue)
         End Function
 
+        ''' <summary>Makes the value the parameter's value (the wrapped value when the parameter holds a variable).</summary>
         Public Sub PackGPValue(pValue As ESRI.ArcGIS.Geodatabase.IGPValue, pParam As IGPParameter) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities.PackGPValue
-            Throw New NotImplementedException()
+            Dim variable = TryCast(pParam.Value, IGPVariable)
+            If variable IsNot Nothing Then
+                variable.Value = pValue
+            Else
+                CType(pParam, IGPParameterEdit).Value = pValue
+            End If
         End Sub
 
+        ''' <summary>Whether the shapefile (with or without ".shp") or folder named by the value's text exists.</summary>
         Public Function Exists(pValue As ESRI.ArcGIS.Geodatabase.IGPValue) As Boolean Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities.Exists
-            Throw New NotImplementedException()
+            Dim text = pValue.GetAsText()
+            If text = "" Then Return False
+            Return IO.File.Exists(text) OrElse IO.File.Exists(text & ".shp") OrElse IO.Directory.Exists(text)
         End Function
 
+        ''' <summary>Deletes the shapefile named by the value's text.</summary>
         Public Sub Delete(pValue As ESRI.ArcGIS.Geodatabase.IGPValue) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities.Delete
-            Throw New NotImplementedException()
+            Dim featureClass = OpenFeatureClass(pValue.GetAsText())
+            If featureClass IsNot Nothing Then CType(featureClass, IDataset).Delete()
         End Sub
 
+        ''' <summary>Opens the shapefile named by the value's text (Nothing when it cannot be opened); no query filter.</summary>
         Public Sub DecodeFeatureLayer(pValue As ESRI.ArcGIS.Geodatabase.IGPValue, ByRef featureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass, ByRef QueryFilter As ESRI.ArcGIS.Geodatabase.IQueryFilter) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities.DecodeFeatureLayer
-            Throw New NotImplementedException()
+            featureClass = OpenFeatureClass(pValue.GetAsText())
+            QueryFilter = Nothing
         End Sub
 
+        ''' <summary>A DEFeatureClass describing the shapefile named by the value's text (Nothing when it cannot be opened).</summary>
         Public Function DecodeDETable(pValue As ESRI.ArcGIS.Geodatabase.IGPValue) As ESRI.ArcGIS.Geodatabase.IDETable Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities.DecodeDETable
-            Throw New NotImplementedException()
+            Dim featureClass = OpenFeatureClass(pValue.GetAsText())
+            If featureClass Is Nothing Then Return Nothing
+            Dim shapeField = featureClass.Fields.Field(featureClass.FindField(featureClass.ShapeFieldName))
+            Return New DEFeatureClass With {
+                .CatalogPath = pValue.GetAsText(),
+                .Fields = CType(CType(featureClass.Fields, IClone).Clone(), IFields),
+                .ShapeType = featureClass.ShapeType,
+                .ShapeFieldName = featureClass.ShapeFieldName,
+                .HasZ = shapeField.GeometryDef.HasZ,
+                .HasM = shapeField.GeometryDef.HasM}
         End Function
 
+        ''' <summary>The data element for a name: a name that is a data element already is returned as it is.</summary>
         Public Function MakeDataElementFromNameObject(pName As ESRI.ArcGIS.esriSystem.IName) As ESRI.ArcGIS.Geodatabase.IDataElement Implements Global.ESRI.ArcGIS.Geoprocessing.IGPUtilities.MakeDataElementFromNameObject
-            Throw New NotImplementedException()
+            Return CType(pName, IDataElement)
+        End Function
+
+        ''' <summary>The shapefile at a path (with or without ".shp"), or Nothing when it cannot be opened.</summary>
+        Private Shared Function OpenFeatureClass(path As String) As IFeatureClass
+            Try
+                path = IO.Path.GetFullPath(path)
+                Dim factory As IWorkspaceFactory = New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory
+                Dim workspace As IFeatureWorkspace = factory.OpenFromFile(IO.Path.GetDirectoryName(path), 0)
+                Return workspace.OpenFeatureClass(IO.Path.GetFileName(path))
+            Catch
+                Return Nothing
+            End Try
         End Function
 
     End Class
@@ -149,21 +320,22 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPUtilities
     End Class
 
+    ''' <summary>Makes data elements for catalog paths; there is no catalog to refresh.</summary>
     Partial Public Class DEUtilities
         Implements Global.ESRI.ArcGIS.Geoprocessing.IDEUtilities
 
         Public WriteOnly Property RefreshCatalogParent As Boolean Implements Global.ESRI.ArcGIS.Geoprocessing.IDEUtilities.RefreshCatalogParent
             Set(value As Boolean)
-                Throw New NotImplementedException()
             End Set
         End Property
 
+        ''' <summary>A DEWorkspace for the workspace type, else a DEFeatureClass, with the catalog path.</summary>
         Public Function MakeDataElement(catalogPath As String, pBrowseOptions As ESRI.ArcGIS.Geodatabase.IDEBrowseOptions, pType As ESRI.ArcGIS.Geodatabase.IGPDataType) As ESRI.ArcGIS.Geodatabase.IDataElement Implements Global.ESRI.ArcGIS.Geoprocessing.IDEUtilities.MakeDataElement
-            Throw New NotImplementedException()
+            If TypeOf pType Is DEWorkspaceType Then Return New DEWorkspace With {.CatalogPath = catalogPath}
+            Return New DEFeatureClass With {.CatalogPath = catalogPath}
         End Function
 
         Public Sub RefreshCatalog(pElement As ESRI.ArcGIS.Geodatabase.IDataElement) Implements Global.ESRI.ArcGIS.Geoprocessing.IDEUtilities.RefreshCatalog
-            Throw New NotImplementedException()
         End Sub
 
     End Class
@@ -172,78 +344,29 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits DEUtilities
     End Class
 
+    ''' <summary>A tool parameter: its definition and its value.</summary>
     Partial Public Class GPParameter
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit, Global.ESRI.ArcGIS.Geoprocessing.IGPParameter
 
-        Public WriteOnly Property DataType As ESRI.ArcGIS.Geodatabase.IGPDataType Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.DataType
-            Set(value As ESRI.ArcGIS.Geodatabase.IGPDataType)
-                Throw New NotImplementedException()
-            End Set
-        End Property
+        Public Property Name As String = "" Implements IGPParameter.Name, IGPParameterEdit.Name
+        Public Property DisplayName As String = "" Implements IGPParameter.DisplayName, IGPParameterEdit.DisplayName
+        Public Property Value As IGPValue Implements IGPParameter.Value, IGPParameterEdit.Value
+        Public Property DataType As IGPDataType Implements IGPParameter.DataType, IGPParameterEdit.DataType
+        Public Property Direction As esriGPParameterDirection Implements IGPParameter.Direction, IGPParameterEdit.Direction
+        Public Property ParameterType As esriGPParameterType Implements IGPParameter.ParameterType, IGPParameterEdit.ParameterType
+        Public Property Domain As IGPDomain Implements IGPParameter.Domain, IGPParameterEdit.Domain
+        Public Property Enabled As Boolean Implements IGPParameter.Enabled, IGPParameterEdit.Enabled
+        Public Property Altered As Boolean Implements IGPParameter.Altered, IGPParameterEdit.Altered
+        Public Property HasBeenValidated As Boolean Implements IGPParameter.HasBeenValidated, IGPParameterEdit.HasBeenValidated
+        Public Property ControlCLSID As UID Implements IGPParameter.ControlCLSID, IGPParameterEdit.ControlCLSID
+        Public Property Category As String = "" Implements IGPParameter.Category, IGPParameterEdit.Category
 
-        Public WriteOnly Property Value As ESRI.ArcGIS.Geodatabase.IGPValue Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.Value
-            Set(value As ESRI.ArcGIS.Geodatabase.IGPValue)
-                Throw New NotImplementedException()
-            End Set
-        End Property
-
-        Public WriteOnly Property Direction As esriGPParameterDirection Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.Direction
-            Set(value As esriGPParameterDirection)
-                Throw New NotImplementedException()
-            End Set
-        End Property
-
-        Public WriteOnly Property DisplayName As String Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.DisplayName
-            Set(value As String)
-                Throw New NotImplementedException()
-            End Set
-        End Property
-
-        Public WriteOnly Property Enabled As Boolean Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.Enabled
-            Set(value As Boolean)
-                Throw New NotImplementedException()
-            End Set
-        End Property
-
-        Public WriteOnly Property Name As String Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.Name
-            Set(value As String)
-                Throw New NotImplementedException()
-            End Set
-        End Property
-
-        Public WriteOnly Property ParameterType As esriGPParameterType Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.ParameterType
-            Set(value As esriGPParameterType)
-                Throw New NotImplementedException()
-            End Set
-        End Property
-
-        Public WriteOnly Property Domain As ESRI.ArcGIS.Geodatabase.IGPDomain Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.Domain
-            Set(value As ESRI.ArcGIS.Geodatabase.IGPDomain)
-                Throw New NotImplementedException()
-            End Set
-        End Property
-
-        Public WriteOnly Property ControlCLSID As ESRI.ArcGIS.esriSystem.UID Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.ControlCLSID
-            Set(value As ESRI.ArcGIS.esriSystem.UID)
-                Throw New NotImplementedException()
-            End Set
-        End Property
+        ''' <summary>Names of the parameters this one depends on.</summary>
+        Friend ReadOnly Dependencies As New List(Of String)
 
         Public Sub AddDependency(dependency As String) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameterEdit.AddDependency
-            Throw New NotImplementedException()
+            Dependencies.Add(If(dependency, ""))
         End Sub
-
-        Public ReadOnly Property IGPParameter_Value As ESRI.ArcGIS.Geodatabase.IGPValue Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameter.Value
-            Get
-                Throw New NotImplementedException()
-            End Get
-        End Property
-
-        Public ReadOnly Property IGPParameter_DisplayName As String Implements Global.ESRI.ArcGIS.Geoprocessing.IGPParameter.DisplayName
-            Get
-                Throw New NotImplementedException()
-            End Get
-        End Property
 
     End Class
 
@@ -255,7 +378,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTableType, Global.ESRI.ArcGIS.Geodatabase.IGPDataType
 
         Public Sub AddDataType(DataType As ESRI.ArcGIS.Geodatabase.IGPDataType, Name As String, Width As Integer, Domain As ESRI.ArcGIS.Geodatabase.IGPDomain) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTableType.AddDataType
-            Throw New NotImplementedException()
         End Sub
 
     End Class
@@ -264,29 +386,34 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPValueTableType
     End Class
 
+    ''' <summary>A table of values as text: rows joined by ";", columns by " " (a single column takes the whole row).</summary>
     Partial Public Class GPValueTable
-        Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTable, Global.ESRI.ArcGIS.Geodatabase.IGPValue
+        Inherits GPTextValue
+        Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTable
+
+        Private ReadOnly columnTypes As New List(Of IGPDataType)
 
         Public Sub AddDataType(DataType As ESRI.ArcGIS.Geodatabase.IGPDataType) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTable.AddDataType
-            Throw New NotImplementedException()
+            columnTypes.Add(DataType)
         End Sub
 
         Public ReadOnly Property RecordCount As Integer Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTable.RecordCount
             Get
-                Throw New NotImplementedException()
+                Return Rows().Length
             End Get
         End Property
 
+        ''' <summary>The cell as a value of its column's type (a feature layer for GPFeatureLayerType, else a string).</summary>
         Public Function GetValue(row As Integer, col As Integer) As ESRI.ArcGIS.Geodatabase.IGPValue Implements Global.ESRI.ArcGIS.Geoprocessing.IGPValueTable.GetValue
-            Throw New NotImplementedException()
+            Dim cell = Rows()(row)
+            If columnTypes.Count > 1 Then cell = cell.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)(col)
+            Dim value As IGPValue = If(col < columnTypes.Count AndAlso TypeOf columnTypes(col) Is GPFeatureLayerType, New GPFeatureLayer, New GPString)
+            value.SetAsText(cell.Trim().Trim("'"c))
+            Return value
         End Function
 
-        Public Function IsEmpty() As Boolean Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.IsEmpty
-            Throw New NotImplementedException()
-        End Function
-
-        Public Function GetAsText() As String Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.GetAsText
-            Throw New NotImplementedException()
+        Private Function Rows() As String()
+            Return valueText.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
         End Function
 
     End Class
@@ -304,16 +431,9 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPFeatureLayerType
     End Class
 
+    ''' <summary>A feature layer given by the path of its shapefile.</summary>
     Partial Public Class GPFeatureLayer
-        Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue
-
-        Public Function IsEmpty() As Boolean Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.IsEmpty
-            Throw New NotImplementedException()
-        End Function
-
-        Public Function GetAsText() As String Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.GetAsText
-            Throw New NotImplementedException()
-        End Function
+        Inherits GPTextValue
 
     End Class
 
@@ -321,11 +441,14 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPFeatureLayer
     End Class
 
+    ''' <summary>Feature classes whose shape type is one of the added types.</summary>
     Partial Public Class GPFeatureClassDomain
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPFeatureClassDomain, Global.ESRI.ArcGIS.Geodatabase.IGPDomain
 
+        Friend ReadOnly ShapeTypes As New List(Of esriGeometryType)
+
         Public Sub AddType(shapeType As ESRI.ArcGIS.Geometry.esriGeometryType) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPFeatureClassDomain.AddType
-            Throw New NotImplementedException()
+            ShapeTypes.Add(shapeType)
         End Sub
 
     End Class
@@ -334,11 +457,14 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPFeatureClassDomain
     End Class
 
+    ''' <summary>Fields whose type is one of the added types.</summary>
     Partial Public Class GPFieldDomain
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPFieldDomain, Global.ESRI.ArcGIS.Geodatabase.IGPDomain
 
+        Friend ReadOnly FieldTypes As New List(Of esriFieldType)
+
         Public Sub AddType(FieldType As ESRI.ArcGIS.Geodatabase.esriFieldType) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPFieldDomain.AddType
-            Throw New NotImplementedException()
+            FieldTypes.Add(FieldType)
         End Sub
 
     End Class
@@ -347,11 +473,14 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPFieldDomain
     End Class
 
+    ''' <summary>Texts that are one of the added codes.</summary>
     Partial Public Class GPCodedValueDomain
         Implements Global.ESRI.ArcGIS.Geoprocessing.IGPCodedValueDomain, Global.ESRI.ArcGIS.Geodatabase.IGPDomain
 
+        Friend ReadOnly Codes As New List(Of String)
+
         Public Sub AddStringCode(Value As String, Name As String) Implements Global.ESRI.ArcGIS.Geoprocessing.IGPCodedValueDomain.AddStringCode
-            Throw New NotImplementedException()
+            Codes.Add(Value)
         End Sub
 
     End Class
@@ -370,15 +499,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
     End Class
 
     Partial Public Class GPString
-        Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue
-
-        Public Function IsEmpty() As Boolean Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.IsEmpty
-            Throw New NotImplementedException()
-        End Function
-
-        Public Function GetAsText() As String Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.GetAsText
-            Throw New NotImplementedException()
-        End Function
+        Inherits GPTextValue
 
     End Class
 
@@ -395,15 +516,17 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPDoubleType
     End Class
 
+    ''' <summary>A number, kept as invariant-culture text.</summary>
     Partial Public Class GPDouble
-        Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue
+        Inherits GPTextValue
 
-        Public Function IsEmpty() As Boolean Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.IsEmpty
-            Throw New NotImplementedException()
-        End Function
-
-        Public Function GetAsText() As String Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.GetAsText
-            Throw New NotImplementedException()
+        Public Overrides Function SetAsText(text As String) As IGPMessage
+            Dim number As Double
+            If text = "" Then Return MyBase.SetAsText("")
+            If Not Double.TryParse(text, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, number) Then
+                Return New GPMessage With {.Type = esriGPMessageType.esriGPMessageTypeError, .ErrorCode = 800, .Description = text & " is not a number"}
+            End If
+            Return MyBase.SetAsText(number.ToString("R", Globalization.CultureInfo.InvariantCulture))
         End Function
 
     End Class
@@ -421,21 +544,23 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPBooleanType
     End Class
 
+    ''' <summary>A flag, kept as "true" or "false".</summary>
     Partial Public Class GPBoolean
-        Implements Global.ESRI.ArcGIS.Geoprocessing.IGPBoolean, Global.ESRI.ArcGIS.Geodatabase.IGPValue
+        Inherits GPTextValue
+        Implements Global.ESRI.ArcGIS.Geoprocessing.IGPBoolean
 
         Public ReadOnly Property Value As Boolean Implements Global.ESRI.ArcGIS.Geoprocessing.IGPBoolean.Value
             Get
-                Throw New NotImplementedException()
+                Return valueText = "true"
             End Get
         End Property
 
-        Public Function IsEmpty() As Boolean Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.IsEmpty
-            Throw New NotImplementedException()
-        End Function
-
-        Public Function GetAsText() As String Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.GetAsText
-            Throw New NotImplementedException()
+        Public Overrides Function SetAsText(text As String) As IGPMessage
+            Dim flag = If(text, "").ToLowerInvariant()
+            If flag <> "" AndAlso flag <> "true" AndAlso flag <> "false" Then
+                Return New GPMessage With {.Type = esriGPMessageType.esriGPMessageTypeError, .ErrorCode = 800, .Description = text & " is not true or false"}
+            End If
+            Return MyBase.SetAsText(flag)
         End Function
 
     End Class
@@ -453,22 +578,18 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPSpatialReferenceType
     End Class
 
+    ''' <summary>A spatial reference given as the path of a .prj file or as WKT.</summary>
     Partial Public Class GPSpatialReference
-        Implements Global.ESRI.ArcGIS.Geoprocessing.IGPSpatialReference, Global.ESRI.ArcGIS.Geodatabase.IGPValue
+        Inherits GPTextValue
+        Implements Global.ESRI.ArcGIS.Geoprocessing.IGPSpatialReference
 
         Public ReadOnly Property SpatialReference As ESRI.ArcGIS.Geometry.ISpatialReference Implements Global.ESRI.ArcGIS.Geoprocessing.IGPSpatialReference.SpatialReference
             Get
-                Throw New NotImplementedException()
+                Dim wkt = valueText
+                If IO.File.Exists(wkt) Then wkt = IO.File.ReadAllText(wkt)
+                Return NtsBridge.SpatialReferenceFromWkt(wkt)
             End Get
         End Property
-
-        Public Function IsEmpty() As Boolean Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.IsEmpty
-            Throw New NotImplementedException()
-        End Function
-
-        Public Function GetAsText() As String Implements Global.ESRI.ArcGIS.Geodatabase.IGPValue.GetAsText
-            Throw New NotImplementedException()
-        End Function
 
     End Class
 

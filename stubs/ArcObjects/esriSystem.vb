@@ -14,10 +14,11 @@ Namespace ESRI.ArcGIS.esriSystem
         ReadOnly Property Count As Integer
         ReadOnly Property Element(index As Integer) As Object
         Sub Add(unk As Object)
+        Sub RemoveAll()
     End Interface
 
     Public Interface IUID
-        WriteOnly Property Value As Object
+        Property Value As Object
         Sub Generate()
     End Interface
 
@@ -30,6 +31,8 @@ Namespace ESRI.ArcGIS.esriSystem
 
     Public Interface ITrackCancel
         Function [Continue]() As Boolean
+        Sub Cancel()
+        Sub Reset()
     End Interface
 
     Public Interface IStepProgressor
@@ -37,23 +40,30 @@ Namespace ESRI.ArcGIS.esriSystem
         Sub [Step]()
     End Interface
 
+    ''' <summary>An ordered list of objects.</summary>
     Partial Public Class Array
         Implements Global.ESRI.ArcGIS.esriSystem.IArray
 
+        Private ReadOnly items As New List(Of Object)
+
         Public ReadOnly Property Count As Integer Implements Global.ESRI.ArcGIS.esriSystem.IArray.Count
             Get
-                Throw New NotImplementedException()
+                Return items.Count
             End Get
         End Property
 
         Public ReadOnly Property Element(index As Integer) As Object Implements Global.ESRI.ArcGIS.esriSystem.IArray.Element
             Get
-                Throw New NotImplementedException()
+                Return items(index)
             End Get
         End Property
 
         Public Sub Add(unk As Object) Implements Global.ESRI.ArcGIS.esriSystem.IArray.Add
-            Throw New NotImplementedException()
+            items.Add(unk)
+        End Sub
+
+        Public Sub RemoveAll() Implements Global.ESRI.ArcGIS.esriSystem.IArray.RemoveAll
+            items.Clear()
         End Sub
 
     End Class
@@ -62,23 +72,45 @@ Namespace ESRI.ArcGIS.esriSystem
         Inherits Array
     End Class
 
+    ''' <summary>A class or interface identifier: a GUID string "{...}" or a ProgId.</summary>
     Partial Public Class UID
         Implements Global.ESRI.ArcGIS.esriSystem.IUID
 
-        Public WriteOnly Property Value As Object Implements Global.ESRI.ArcGIS.esriSystem.IUID.Value
-            Set(value As Object)
-                Throw New NotImplementedException()
-            End Set
-        End Property
+        Public Property Value As Object Implements Global.ESRI.ArcGIS.esriSystem.IUID.Value
 
+        ''' <summary>Sets the value to a new GUID string.</summary>
         Public Sub Generate() Implements Global.ESRI.ArcGIS.esriSystem.IUID.Generate
-            Throw New NotImplementedException()
+            Value = Guid.NewGuid().ToString("B").ToUpperInvariant()
         End Sub
 
     End Class
 
     Public Class UIDClass
         Inherits UID
+    End Class
+
+    ''' <summary>Lets work go on until Cancel is called.</summary>
+    Public Class CancelTracker
+        Implements Global.ESRI.ArcGIS.esriSystem.ITrackCancel
+
+        Private cancelled As Boolean
+
+        Public Function [Continue]() As Boolean Implements Global.ESRI.ArcGIS.esriSystem.ITrackCancel.Continue
+            Return Not cancelled
+        End Function
+
+        Public Sub Cancel() Implements Global.ESRI.ArcGIS.esriSystem.ITrackCancel.Cancel
+            cancelled = True
+        End Sub
+
+        Public Sub Reset() Implements Global.ESRI.ArcGIS.esriSystem.ITrackCancel.Reset
+            cancelled = False
+        End Sub
+
+    End Class
+
+    Public Class CancelTrackerClass
+        Inherits CancelTracker
     End Class
 
 End Namespace
