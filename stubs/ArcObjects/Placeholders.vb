@@ -7,10 +7,6 @@ Namespace ESRI.ArcGIS.CatalogUI
     Public Class NamespacePlaceholder
     End Class
 End Namespace
-Namespace ESRI.ArcGIS.DataSourcesFile
-    Public Class NamespacePlaceholder
-    End Class
-End Namespace
 Namespace ESRI.ArcGIS.DataSourcesGDB
     Public Class NamespacePlaceholder
     End Class
