@@ -17,4 +17,22 @@ Namespace ESRI.ArcGIS.ArcMapUI
         ReadOnly Property FocusMap As ESRI.ArcGIS.Carto.IMap
     End Interface
 
+    ''' <summary>An ArcMap document holding one map, its focus map.</summary>
+    Partial Public Class MxDocument
+        Implements IDocument, IMxDocument
+
+        Private ReadOnly m_focusMap As IMap = New Map With {.Name = "Layers"}
+
+        Public ReadOnly Property FocusMap As IMap Implements IMxDocument.FocusMap
+            Get
+                Return m_focusMap
+            End Get
+        End Property
+
+    End Class
+
+    Public Class MxDocumentClass
+        Inherits MxDocument
+    End Class
+
 End Namespace
