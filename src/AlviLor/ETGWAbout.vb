@@ -92,7 +92,7 @@ Public NotInheritable Class ETGWAbout : Inherits BaseCommand
     Dim Name As New AboutForm
     Dim WizError As String = String.Empty
     Dim ErrDesc As String = String.Empty
-    Dim etasgsettings As New GeoWizardsInterop.WGTEGeneralFR
+    Dim etasgsettings As New GeoWizardsInterop.WGTEGeneralFRClass
 
     ' The licence is queried before the branch. WizError and ErrDesc are filled by reference but
     ' shown only when AppState.IsActive is False.

@@ -92,7 +92,7 @@ Public NotInheritable Class ETGWRegister : Inherits BaseCommand
       Dim frmx, frmy, frmw, frmh As Integer
       Dim returnval As Boolean
       If AppState.IsActive = True Then
-        Dim ETGWETR As New GeoWizardsInterop.WGTEGeneralFR
+        Dim ETGWETR As New GeoWizardsInterop.WGTEGeneralFRClass
         Dim ret1 As Boolean
         ' The check-in message appears only when ETFReleaseLicense returns True.
         ret1 = ETGWETR.ETFReleaseLicense()

@@ -98,7 +98,7 @@ Public NotInheritable Class ETGWRequest
         Try
 
             If AppState.IsActive Then
-                Dim objETGWRequest As GeoWizardsInterop.WGTEGeneralFR = New GeoWizardsInterop.WGTEGeneralFRClass
+                Dim objETGWRequest As GeoWizardsInterop.WGTEGeneralFRClass = New GeoWizardsInterop.WGTEGeneralFRClass
                 Dim frm As New WGTRequestFR
 
                 Dim result As DialogResult = frm.ShowDialog()

@@ -23,7 +23,7 @@ Public Class ET_GPBatchDropZM
     Dim m_paramvalues As IArray
     Dim m_inputFC As IGPValue
     Dim m_gpUtilities As GPUtilities
-    Dim ETWizard As ETGW_Core
+    Dim ETWizard As ETGW_CoreClass
 
     Public Sub New()
         m_gpUtilities = New GPUtilities

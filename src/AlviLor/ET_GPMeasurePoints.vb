@@ -32,7 +32,7 @@ Public Class ET_GPMeasurePoints
     ''' </summary>
     Private gpvParameters As IArray
     Private gpUtilities As GPUtilities
-    Private meODWGCreatorCore As ETGW_Core
+    Private meODWGCreatorCore As ETGW_CoreClass
 
     Public Sub New()
         gpUtilities = New GPUtilities
@@ -95,7 +95,7 @@ Public Class ET_GPMeasurePoints
     ''' exactly 101.
     ''' </summary>
     Private Function IGPFunction_IsLicensed() As Boolean Implements IGPFunction.IsLicensed
-        meODWGCreatorCore = New ETGW_Core
+        meODWGCreatorCore = New ETGW_CoreClass
         If meODWGCreatorCore.ET_Torbi(552988) = 101 Then
             Return True
         Else
@@ -437,7 +437,7 @@ Public Class ET_GPMeasurePoints
         Dim pSpatialReference As ISpatialReference = Nothing
 
         Try
-            meODWGCreatorCore = New ETGW_Core
+            meODWGCreatorCore = New ETGW_CoreClass
 
             ' From here on, the runtime values replace the cached definitions.
             gpvParameters = paramvalues

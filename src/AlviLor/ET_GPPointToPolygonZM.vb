@@ -25,7 +25,7 @@ Public Class ET_GPPointToPolygonZM
     ''' </summary>
     Private cts As IArray
     Private ctt As GPUtilities = New GPUtilities
-    Private ctu As GeoWizardsInterop.ETGW_Core
+    Private ctu As GeoWizardsInterop.ETGW_CoreClass
 
 
     Private ReadOnly Property DisplayName() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DisplayName
@@ -76,7 +76,7 @@ Public Class ET_GPPointToPolygonZM
     End Function
 
     Private Function IsLicensed() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.IsLicensed
-        ctu = New GeoWizardsInterop.ETGW_Core
+        ctu = New GeoWizardsInterop.ETGW_CoreClass
         If ctu.ET_Torbi(552988) = 101 Then
             IsLicensed = True
         Else
@@ -435,7 +435,7 @@ Public Class ET_GPPointToPolygonZM
         Dim ctg As String = String.Empty
 
         Try
-            ctu = New GeoWizardsInterop.ETGW_Core
+            ctu = New GeoWizardsInterop.ETGW_CoreClass
             ' From here cts refers to the runtime values, not the definitions.
             cts = paramvalues
             'Get the input feature class

@@ -26,7 +26,7 @@ Public Class ET_GPPointToPolylineZM
     ''' Core object holding the licensing check and the point-to-polyline work. A new instance is
     ''' created in both IsLicensed and Execute.
     ''' </summary>
-    Private etgpcore As GeoWizardsInterop.ETGW_Core
+    Private etgpcore As GeoWizardsInterop.ETGW_CoreClass
 
 #Region "IGPFunction Members"
 
@@ -75,7 +75,7 @@ Public Class ET_GPPointToPolylineZM
         Return Nothing
     End Function
     Private Function IGPFunction_IsLicensed() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.IsLicensed
-        etgpcore = New GeoWizardsInterop.ETGW_Core
+        etgpcore = New GeoWizardsInterop.ETGW_CoreClass
         ' The tool is licensed only when the core returns this exact code. Any other result
         ' disables it.
         If etgpcore.ET_Torbi(552988) = 101 Then Return True Else Return False

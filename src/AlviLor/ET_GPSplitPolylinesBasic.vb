@@ -18,7 +18,7 @@ Public Class ET_GPSplitPolylinesBasic
     Private m_value As IGPValue
     Private m_paramvalues As IArray
     Private m_gpUtilities3 As GPUtilities = New GPUtilities
-    Private m_Logfile As ETGW_Core
+    Private m_Logfile As ETGW_CoreClass
 
     Private ReadOnly Property IGPFunction_DisplayName() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DisplayName
         Get
@@ -72,7 +72,7 @@ Public Class ET_GPSplitPolylinesBasic
     ''' before splitting.
     ''' </summary>
     Private Function IGPFunction_IsLicensed() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.IsLicensed
-        m_Logfile = New ETGW_Core
+        m_Logfile = New ETGW_CoreClass
         If m_Logfile.ET_Torbi(552988) = 101 Then
             Return True
         Else
@@ -300,7 +300,7 @@ Public Class ET_GPSplitPolylinesBasic
 
         Try
 
-            m_Logfile = New ETGW_Core
+            m_Logfile = New ETGW_CoreClass
             m_paramvalues = paramvalues
 
             Dim param = CType(m_paramvalues.Element(0), IGPParameter)

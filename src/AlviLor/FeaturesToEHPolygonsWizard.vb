@@ -8,7 +8,7 @@ Public Class FeaturesToEHPolygonsWizard
 
 #Region "My variables"
     Dim m_pOutpuFeatureclassName As AppState.ClassInfo
-    Dim ET1 As GeoWizardsInterop.WGTEGeneralFR
+    Dim ET1 As GeoWizardsInterop.WGTEGeneralFRClass
     Dim sFun As String
 #End Region
 
@@ -62,7 +62,7 @@ Public Class FeaturesToEHPolygonsWizard
         End If
 
         'Create the instance of the class WGTEGeneralFR
-        ET1 = New GeoWizardsInterop.WGTEGeneralFR
+        ET1 = New GeoWizardsInterop.WGTEGeneralFRClass
 
         If sFun = EmbeddedResources.gh(73049) Then
             Me.OrientationGroup.Visible = False

@@ -13,7 +13,7 @@ Public Class ZMToPlainWizard
     Inherits System.Windows.Forms.Form
 
     Dim loc As GeoTools.AppState.ClassInfo
-    Dim WGTEGeneralFR As GeoWizardsInterop.WGTEGeneralFR
+    Dim WGTEGeneralFR As GeoWizardsInterop.WGTEGeneralFRClass
     Dim sFrmType As String
 
 #Region " Form Code "
@@ -49,7 +49,7 @@ Public Class ZMToPlainWizard
         For x = 1 To Array1.Count
             Me.cmbLay.Items.Add(Array1(x))
         Next x
-        WGTEGeneralFR = New GeoWizardsInterop.WGTEGeneralFR
+        WGTEGeneralFR = New GeoWizardsInterop.WGTEGeneralFRClass
 
         ' sFrmType must equal one of these four strings exactly. Otherwise the designer captions
         ' stay, and Finish calls no run method, so bRet stays False and failure is reported.

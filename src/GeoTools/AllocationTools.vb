@@ -18,7 +18,7 @@ Partial Module AllocationTools
             dCutOff = 1000000000
         End If
 
-        Dim WGTEGeneralFR1 As New GeoWizardsInterop.WGTEGeneralFR
+        Dim WGTEGeneralFR1 As New GeoWizardsInterop.WGTEGeneralFRClass
         Dim lic As String = String.Empty
         Dim msg As String = String.Empty
         Dim state As Boolean = WGTEGeneralFR1.IsLicensed(lic, msg)

@@ -535,7 +535,7 @@ Partial Module PolygonTools
               Dim pFeatCl As IFeatureClass = Nothing
               pFeatCl = ETWTool.ETM_CreatePolygons(pInFeatureClass, sOutFileName, sCentersDGD, iNoPts, c_pntFeaturesFCOwner, 0, pntOwner, sMessage, iCancel)
               If Not (pFeatCl Is Nothing) Then
-                Dim pSpJoin As New WGTEGeneralFR
+                Dim pSpJoin As New WGTEGeneralFRClass
                 polyFC = pSpJoin.ET_SpatialJoin2(pFeatCl, pntFC, sOutFileName, c_POLY_FID, True, 0, sMessage, "", "", "")
                 If Not polyFC Is Nothing Then
                   FieldsReorder(polyFC, c_POLY_FID)
@@ -660,7 +660,7 @@ Partial Module PolygonTools
               Dim pFeatCl As IFeatureClass = Nothing
               pFeatCl = ETWTool.ETM_CreatePolygonsWithArcs(pInFeatureClass, sOutFileName, sCentersDGD, c_pntFeaturesFCOwner, pntOwner, sMessage, iCancel)
               If Not (pFeatCl Is Nothing) Then
-                Dim pSpJoin As New WGTEGeneralFR
+                Dim pSpJoin As New WGTEGeneralFRClass
                 polyFC = pSpJoin.ET_SpatialJoin2(pFeatCl, pntFC, sOutFileName, c_POLY_FID, True, 0, sMessage, "", "", "")
                 If Not polyFC Is Nothing Then
                   FieldsReorder(polyFC, c_POLY_FID)

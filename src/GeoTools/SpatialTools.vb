@@ -40,7 +40,7 @@ Module SpatialTools
             sOrigNonSpatialIDCodes = New Dictionary(Of String, String)
 
             'Check the license
-            Dim pETGWGeneralExt As New WGTEGeneralFR
+            Dim pETGWGeneralExt As New WGTEGeneralFRClass
             Dim boolGetAltLicese As Boolean
             Dim sProduct As String = String.Empty
             Dim sReason As String = String.Empty
@@ -349,7 +349,7 @@ Module SpatialTools
             sOrigNonSpatialIDCodes = New Dictionary(Of String, String)
 
             'Check the license
-            Dim pETGWGeneralExt As New WGTEGeneralFR
+            Dim pETGWGeneralExt As New WGTEGeneralFRClass
             Dim boolGetAltLicese As Boolean
             Dim sProduct As String = String.Empty
             Dim sReason As String = String.Empty
@@ -674,7 +674,7 @@ Module SpatialTools
 
         Dim sOutWorkspaceType As String
         'Check the license
-        Dim pETExt As New WGTEGeneralFR
+        Dim pETExt As New WGTEGeneralFRClass
         Dim boolGetAltLicese As Boolean
         Dim sProduct As String = String.Empty
         Dim sReason As String = String.Empty

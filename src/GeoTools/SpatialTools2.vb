@@ -319,7 +319,7 @@ Partial Module SpatialTools2
         Dim sENQFN2 As String
         Dim dMinDist As Double
         Dim bRet As Boolean
-        Dim WizardFr As WGTEGeneralFR
+        Dim WizardFr As WGTEGeneralFRClass
 
         Try
 
@@ -360,7 +360,7 @@ Partial Module SpatialTools2
             ' type. Both branches set pFCs, which is checked below.
             Select Case (Left(sFMCl, 3) = EmbeddedResources.GetString(56753) Or Left(sFMCl, 3) = EmbeddedResources.GetString(56760))
                 Case (True)
-                    WizardFr = New WGTEGeneralFR
+                    WizardFr = New WGTEGeneralFRClass
                     'Sometimes the user select a similar name layer and the program has problems
                     Call AppState.ClearLayerSelection()
                     ' bLsd makes the loop below measure every joined line and polygon pair and
