@@ -85,10 +85,10 @@ Partial Module AllocationTools
 
             ' prerequisites are done - create output FC from inputs
             If sDriver = EmbeddedResources.gh(45194) Then
-                pOutFC = WorkspaceHelpers.cp(sOutFName, EmbeddedResources.gh(63622), EmbeddedResources.gh(8271), pSpatialReference, _
+                pOutFC = WorkspaceHelpers.CreateEmptyFeatureClass(sOutFName, EmbeddedResources.gh(63622), EmbeddedResources.gh(8271), pSpatialReference, _
                     EmbeddedResources.gh(51940), False, False, Nothing)
             Else
-                pOutFC = WorkspaceHelpers.co(sOutFName, EmbeddedResources.gh(63622), EmbeddedResources.gh(8271), pSpatialReference, _
+                pOutFC = WorkspaceHelpers.CreateEmptyFeatureClassOther(sOutFName, EmbeddedResources.gh(63622), EmbeddedResources.gh(8271), pSpatialReference, _
                     EmbeddedResources.gh(51940), False, False, Nothing)
             End If
 
@@ -109,31 +109,31 @@ Partial Module AllocationTools
             ' A -1 index means the field is absent. The lookup is repeated after the call so later
             ' writes use the current index.
             If iOFacID = -1 Then
-                Call WorkspaceHelpers.dp(pOutFC, EmbeddedResources.gh(63667), EmbeddedResources.gh(46628), _
+                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(63667), EmbeddedResources.gh(46628), _
                     10, 0, "", 0)
                 iOFacID = pOutFC.FindField(EmbeddedResources.gh(63667))
             End If
 
             If iOCustID = -1 Then
-                Call WorkspaceHelpers.dp(pOutFC, EmbeddedResources.gh(63688), EmbeddedResources.gh(46628), _
+                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(63688), EmbeddedResources.gh(46628), _
                     10, 0, "", 0)
                 iOCustID = pOutFC.FindField(EmbeddedResources.gh(63688))
             End If
 
             If iOFacName = -1 Then
-                Call WorkspaceHelpers.dp(pOutFC, EmbeddedResources.gh(63633), EmbeddedResources.gh(7139), _
+                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(63633), EmbeddedResources.gh(7139), _
                     20, 0, "", 0)
                 iOFacName = pOutFC.FindField(EmbeddedResources.gh(63633))
             End If
 
             If iOCustName = -1 Then
-                Call WorkspaceHelpers.dp(pOutFC, EmbeddedResources.gh(63650), EmbeddedResources.gh(7139), _
+                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(63650), EmbeddedResources.gh(7139), _
                     20, 0, "", 0)
                 iOCustName = pOutFC.FindField(EmbeddedResources.gh(63650))
             End If
 
             If iOCost = -1 Then
-                Call WorkspaceHelpers.dp(pOutFC, EmbeddedResources.gh(58415), EmbeddedResources.gh(6794), _
+                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(58415), EmbeddedResources.gh(6794), _
                     10, 2, "", 0)
                 iOCost = pOutFC.FindField(EmbeddedResources.gh(58415))
             End If
@@ -146,7 +146,7 @@ Partial Module AllocationTools
             sMsgText = EmbeddedResources.gh(63756)
             Dim numFeatures As Integer = pFacilityFC.FeatureCount(Nothing)
             Dim stepSize As Integer = GeoHelpers.ET_GetStep(numFeatures)
-            lPDCurPos = PolygonTools.fs(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
+            lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
                 stepSize, sMsgHeader, sMsgText, True)
 
             lJob = 2
@@ -229,14 +229,14 @@ Partial Module AllocationTools
                 Call DialogHelper.hm(EmbeddedResources.gh(47355), EmbeddedResources.gh(63833), False)
                 Return Nothing
             End If
-            lPDCurPos = PolygonTools.ft(pProgressDialog, pStepProgressor, pTrackCancel)
+            lPDCurPos = PolygonTools.ET_FinalizeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel)
 
             '2 - read customers
             lJob = 3
             sMsgText = EmbeddedResources.gh(63858)
             numFeatures = pCustomersFC.FeatureCount(Nothing)
             stepSize = GeoHelpers.ET_GetStep(numFeatures)
-            lPDCurPos = PolygonTools.fs(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
+            lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
                 stepSize, sMsgHeader, sMsgText, True)
 
             inCursor = pCustomersFC.Search(Nothing, False)
@@ -299,7 +299,7 @@ Partial Module AllocationTools
                 Call DialogHelper.hm(EmbeddedResources.gh(47355), EmbeddedResources.gh(63833), False)
                 Return Nothing
             End If
-            lPDCurPos = PolygonTools.ft(pProgressDialog, pStepProgressor, pTrackCancel)
+            lPDCurPos = PolygonTools.ET_FinalizeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel)
 
             '3 = Build matrix of Euclidean distance
             lJob = 4
@@ -328,7 +328,7 @@ Partial Module AllocationTools
             lJob = 42
             sMsgText = EmbeddedResources.gh(63913)
             numFeatures = iNFac
-            lPDCurPos = PolygonTools.fs(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
+            lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
                 1, sMsgHeader, sMsgText, True)
             Dim pCustPnt As NetworkData.ETNPoint
             Dim pMeasure As NetworkData.ETNPoint
@@ -365,13 +365,13 @@ Partial Module AllocationTools
                 Call DialogHelper.hm(EmbeddedResources.gh(47355), EmbeddedResources.gh(63833), False)
                 Return Nothing
             End If
-            lPDCurPos = PolygonTools.ft(pProgressDialog, pStepProgressor, pTrackCancel)
+            lPDCurPos = PolygonTools.ET_FinalizeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel)
 
             '4 - do selection of n facilities
             sMsgText = EmbeddedResources.gh(63962)
             numFeatures = 2
             lJob = 7
-            lPDCurPos = PolygonTools.fs(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
+            lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
                 1, sMsgHeader, sMsgText, True)
             pStepProgressor.Step()
 
@@ -381,11 +381,11 @@ Partial Module AllocationTools
 
             ' 5 = Evaluate total cost
             lJob = 8
-            lPDCurPos = PolygonTools.ft(pProgressDialog, pStepProgressor, pTrackCancel)
+            lPDCurPos = PolygonTools.ET_FinalizeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel)
             sMsgText = EmbeddedResources.gh(64073)
             numFeatures = iNCust
             stepSize = GeoHelpers.ET_GetStep(dicCust.Count)
-            lPDCurPos = PolygonTools.fs(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
+            lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
                 stepSize, sMsgHeader, sMsgText, True)
 
             If bCandidatesOK Then
@@ -397,10 +397,10 @@ Partial Module AllocationTools
                 Dim iff As Boolean
 
                 If sDriver = EmbeddedResources.gh(45194) Then
-                    OutCostFC = WorkspaceHelpers.cp(sOutFacFN, EmbeddedResources.gh(63622), EmbeddedResources.gh(16487), pSpatialReference, _
+                    OutCostFC = WorkspaceHelpers.CreateEmptyFeatureClass(sOutFacFN, EmbeddedResources.gh(63622), EmbeddedResources.gh(16487), pSpatialReference, _
                         EmbeddedResources.gh(51940), False, False, Nothing)
                 Else
-                    OutCostFC = WorkspaceHelpers.co(sOutFacFN, EmbeddedResources.gh(63622), EmbeddedResources.gh(16487), pSpatialReference, _
+                    OutCostFC = WorkspaceHelpers.CreateEmptyFeatureClassOther(sOutFacFN, EmbeddedResources.gh(63622), EmbeddedResources.gh(16487), pSpatialReference, _
                         EmbeddedResources.gh(51940), False, False, Nothing)
                 End If
 
@@ -412,32 +412,32 @@ Partial Module AllocationTools
                 iMaxDist = OutCostFC.FindField(EmbeddedResources.gh(64212))
                 iTotDist = OutCostFC.FindField(EmbeddedResources.gh(64229))
                 If iFIDFac = -1 Then
-                    Call WorkspaceHelpers.dp(OutCostFC, EmbeddedResources.gh(63667), EmbeddedResources.gh(46628), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(63667), EmbeddedResources.gh(46628), _
                         10, 0, "", 0)
                     iFIDFac = OutCostFC.FindField(EmbeddedResources.gh(63667))
                 End If
                 If iFact = -1 Then
-                    Call WorkspaceHelpers.dp(OutCostFC, EmbeddedResources.gh(63633), EmbeddedResources.gh(7139), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(63633), EmbeddedResources.gh(7139), _
                         20, 0, "", 0)
                     iFact = OutCostFC.FindField(EmbeddedResources.gh(63633))
                 End If
                 If iFalloff = -1 Then
-                    Call WorkspaceHelpers.dp(OutCostFC, EmbeddedResources.gh(64184), EmbeddedResources.gh(7139), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(64184), EmbeddedResources.gh(7139), _
                         10, 0, "", 0)
                     iFalloff = OutCostFC.FindField(EmbeddedResources.gh(64184))
                 End If
                 If iCustomers = -1 Then
-                    Call WorkspaceHelpers.dp(OutCostFC, EmbeddedResources.gh(64193), EmbeddedResources.gh(46628), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(64193), EmbeddedResources.gh(46628), _
                         10, 0, "", 0)
                     iCustomers = OutCostFC.FindField(EmbeddedResources.gh(64193))
                 End If
                 If iMaxDist = -1 Then
-                    Call WorkspaceHelpers.dp(OutCostFC, EmbeddedResources.gh(64212), EmbeddedResources.gh(6794), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(64212), EmbeddedResources.gh(6794), _
                         10, 2, "", 0)
                     iMaxDist = OutCostFC.FindField(EmbeddedResources.gh(64212))
                 End If
                 If iTotDist = -1 Then
-                    Call WorkspaceHelpers.dp(OutCostFC, EmbeddedResources.gh(64229), EmbeddedResources.gh(6794), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(64229), EmbeddedResources.gh(6794), _
                         10, 2, "", 0)
                     iTotDist = OutCostFC.FindField(EmbeddedResources.gh(64229))
                 End If
@@ -520,7 +520,7 @@ Partial Module AllocationTools
                             lJob = 85
                             ' IDs written out are the source feature OIDs taken from Index, not
                             ' the internal 0-based positions.
-                            iff = im(pFeatCur, inFeatureBuffer, lineGeom, facCol(custFinal.Center).Index, _
+                            iff = InsertLinkFeature(pFeatCur, inFeatureBuffer, lineGeom, facCol(custFinal.Center).Index, _
                                 custCol(custFinal.ObjectId).Index, iOFacID, iOCustID, _
                                 facCol(custFinal.Center).Name, custCol(custFinal.ObjectId).Name, custFinal.Cost, _
                                 iOFacName, iOCustName, iOCost)
@@ -535,7 +535,7 @@ Partial Module AllocationTools
                     Call DialogHelper.hm(EmbeddedResources.gh(47355), EmbeddedResources.gh(63833), False)
                     Return Nothing
                 End If
-                lPDCurPos = PolygonTools.ft(pProgressDialog, pStepProgressor, pTrackCancel)
+                lPDCurPos = PolygonTools.ET_FinalizeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel)
                 inFacCursor = OutCostFC.Insert(True)
                 inFacFeatureBuffer = OutCostFC.CreateFeatureBuffer()
                 lJob = 87

@@ -30,5 +30,20 @@ Module AppState
         Public wsValid As Boolean
     End Structure
 
+    ''' <summary>Cancel tracker of the running preprocessing; InitProgress gives a fresh one.</summary>
+    Public ProgressCancel As ESRI.ArcGIS.esriSystem.ITrackCancel
+
+    ''' <summary>Starts the progress of a new preprocessing run with a fresh cancel tracker.</summary>
+    Public Sub InitProgress()
+        ProgressCancel = New ESRI.ArcGIS.esriSystem.CancelTracker
+    End Sub
+
+    ''' <summary>Clears the feature selection of the focus map, so no selected layer narrows a run.</summary>
+    Public Sub ClearLayerSelection()
+        If MxApplication Is Nothing Then Return
+        Dim pDocument As IMxDocument = CType(CType(MxApplication, ESRI.ArcGIS.Framework.IApplication).Document, IMxDocument)
+        pDocument.FocusMap.ClearSelection()
+    End Sub
+
 End Module
 End Namespace

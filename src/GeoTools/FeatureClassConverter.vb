@@ -77,7 +77,7 @@ Module FeatureClassConverter
             ' When the input has no features the loop never runs. bFlag then keeps this return
             ' value, which alone decides whether the empty output class is returned or treated as
             ' cancelled.
-            bFlag = PolygonTools.InitProgressDialog(pProgressDialog2, pStepProgressor, pTracCancel, lFCount, lStep, _
+            bFlag = PolygonTools.ET_InitializeProgDialog(pProgressDialog2, pStepProgressor, pTracCancel, lFCount, lStep, _
                                                 sMsg, sTitle, True)
             'Prepare for writing new features
             lCurrentStep = 2
@@ -147,7 +147,7 @@ Module FeatureClassConverter
             GeoHelpers.ReleaseObject(CObj(pInsertCursor))
             GeoHelpers.ReleaseObject(CObj(pFeatBuffer))
             GeoHelpers.ReleaseObject(CObj(pSearchCursor))
-            bFlag = PolygonTools.ReleaseProgressDialog(pProgressDialog2, pStepProgressor, pTracCancel)
+            bFlag = PolygonTools.ET_FinalizeProgDialog(pProgressDialog2, pStepProgressor, pTracCancel)
         End Try
     End Function
 
@@ -207,7 +207,7 @@ Module FeatureClassConverter
             Dim sMsg As String = EmbeddedResources.GetString(55430)
             Dim sTitle As String = EmbeddedResources.GetString(55228)
             Dim lStep As Integer = GeoHelpers.ET_GetStep(lFCount)
-            bFlag = PolygonTools.InitProgressDialog(pProgressDialog2, pStepProgressor, pTracCancel, lFCount, lStep, _
+            bFlag = PolygonTools.ET_InitializeProgDialog(pProgressDialog2, pStepProgressor, pTracCancel, lFCount, lStep, _
                                                 sMsg, sTitle, True)
             'Prepare for writing new features
             lCurrentStep = 2
@@ -281,7 +281,7 @@ Module FeatureClassConverter
             GeoHelpers.ReleaseObject(CObj(pInsertCursor))
             GeoHelpers.ReleaseObject(CObj(pFeatBuffer))
             GeoHelpers.ReleaseObject(CObj(pSearchCursor))
-            bFlag = PolygonTools.ReleaseProgressDialog(pProgressDialog2, pStepProgressor, pTracCancel)
+            bFlag = PolygonTools.ET_FinalizeProgDialog(pProgressDialog2, pStepProgressor, pTracCancel)
         End Try
     End Function
 
@@ -337,7 +337,7 @@ Module FeatureClassConverter
             Dim sMsg As String = EmbeddedResources.GetString(55688)
             Dim sTitle As String = EmbeddedResources.GetString(55228)
             Dim lStep As Integer = GeoHelpers.ET_GetStep(lFCount)
-            bFlag = PolygonTools.InitProgressDialog(pProgressDialog2, pStepProgressor, pTracCancel, lFCount, _
+            bFlag = PolygonTools.ET_InitializeProgDialog(pProgressDialog2, pStepProgressor, pTracCancel, lFCount, _
                                             lStep, sMsg, sTitle, True)
             'Prepare for writing new features
             lCurrentStep = 2
@@ -405,7 +405,7 @@ Module FeatureClassConverter
             GeoHelpers.ReleaseObject(CObj(pInsertCursor))
             GeoHelpers.ReleaseObject(CObj(pFeatBuffer))
             GeoHelpers.ReleaseObject(CObj(pSearchCursor))
-            bFlag = PolygonTools.ReleaseProgressDialog(pProgressDialog2, pStepProgressor, pTracCancel)
+            bFlag = PolygonTools.ET_FinalizeProgDialog(pProgressDialog2, pStepProgressor, pTracCancel)
 
         End Try
     End Function

@@ -70,7 +70,7 @@ Partial Module PolygonTools
       sDGD = My.Computer.FileSystem.GetTempFileName()
 
       'This call creates a DGD file from polygon boundaries, get the text file name of the DGD file back
-      Dim ETWTool As New WTmodule
+      Dim ETWTool As New WTmoduleClass
       Dim iRet As Integer
       Dim iMaxPtDens As Integer = 300
 
@@ -193,7 +193,7 @@ Partial Module PolygonTools
       sDGD = My.Computer.FileSystem.GetTempFileName()
 
       'This call creates a DGD file from polygon boundaries, get the text file name of the DGD file back
-      Dim ETWTool As New WTmodule
+      Dim ETWTool As New WTmoduleClass
       Dim iMaxPtDens As Integer = 1000
       ' Half the aggregation tolerance is passed to the DGD writer below. For example, a tolerance
       ' of 10 passes 5.
@@ -304,7 +304,7 @@ Partial Module PolygonTools
       sFld = c_pFldID
 
       'This call creates a DGD file from polygon boundaries, get the text file name of the DGD file back
-      Dim ETWTool As New WTmodule
+      Dim ETWTool As New WTmoduleClass
       Dim sDGD As String = My.Computer.FileSystem.GetTempFileName()
       ' The preprocessing below receives a tenth of the minimum width and half of the maximum
       ' width. For example, dMin 2 and dMax 20 give 0.2 and 10.
@@ -491,7 +491,7 @@ Partial Module PolygonTools
       Dim sFld As String
       sFld = c_pFldID
 
-      Dim ETWTool As New WTmodule
+      Dim ETWTool As New WTmoduleClass
       Dim bOK As Boolean
       AppState.InitProgress()
 
@@ -744,7 +744,7 @@ Partial Module PolygonTools
       'This call creates a text file from polygon boundaries, 
       'it also creates a DGD file from polygon boundaries, 
       'get the text file name of the DGD file back
-      Dim ETWTool As New WTmodule
+      Dim ETWTool As New WTmoduleClass
       Dim iMaxPtDens As Integer = 1000
 
       'This is the call to the MuText

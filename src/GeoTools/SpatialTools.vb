@@ -108,11 +108,11 @@ Module SpatialTools
             If pRandomPointsFC.FindField(EmbeddedResources.gh(7064)) = -1 Then
                 ' Skipped when the output already has this field, so each name is added at most
                 ' once.
-                Call WorkspaceHelpers.dp(pRandomPointsFC, EmbeddedResources.gh(7064), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
+                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.gh(7064), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
             End If
 
             If pRandomPointsFC.FindField(EmbeddedResources.gh(7073)) = -1 Then
-                Call WorkspaceHelpers.dp(pRandomPointsFC, EmbeddedResources.gh(7073), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
+                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.gh(7073), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
             End If
 
             ' Each key is checked first because Dictionary.Add throws on a duplicate, which would
@@ -165,7 +165,7 @@ Module SpatialTools
             lStep = 5
 
             'Start the stepped progress bar 
-            Cancel = PolygonTools.fs(pPDialog, pStepProgressor, pTrackCancel, lFCount, iStep, sTypeField, _
+            Cancel = PolygonTools.ET_InitializeProgDialog(pPDialog, pStepProgressor, pTrackCancel, lFCount, iStep, sTypeField, _
                                           sTypeFieldLong, True)
 
             ' The cursor is non-recycling, so each NextFeature returns its own feature object.
@@ -314,7 +314,7 @@ Module SpatialTools
             GeoHelpers.ep(pFBuffer)
             GeoHelpers.ep(pFCursor)
 
-            Cancel = PolygonTools.ft(pPDialog, pStepProgressor, pTrackCancel)
+            Cancel = PolygonTools.ET_FinalizeProgDialog(pPDialog, pStepProgressor, pTrackCancel)
 
         End Try
     End Function
@@ -406,16 +406,16 @@ Module SpatialTools
             lStep = 3
             'Add the output fields if not already there
             If pRandomPointsFC.FindField(EmbeddedResources.gh(7064)) = -1 Then
-                Call WorkspaceHelpers.dp(pRandomPointsFC, EmbeddedResources.gh(7064), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
+                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.gh(7064), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
             End If
 
             If pRandomPointsFC.FindField(EmbeddedResources.gh(7073)) = -1 Then
-                Call WorkspaceHelpers.dp(pRandomPointsFC, EmbeddedResources.gh(7073), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
+                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.gh(7073), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
 
             End If
 
             If pRandomPointsFC.FindField(EmbeddedResources.gh(57607)) = -1 Then
-                Call WorkspaceHelpers.dp(pRandomPointsFC, EmbeddedResources.gh(57607), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
+                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.gh(57607), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
             End If
             'Get output field indexes
             Dim iOPointTypeF, iOXField, iOYField, iOShapeLen As Integer
@@ -467,7 +467,7 @@ Module SpatialTools
             lStep = 5
 
             'Start the stepped progress bar 
-            Cancel = PolygonTools.fs(pPDialog, pStepProgressor, pTrackCancel, lFCount, iStep, sTypeField, _
+            Cancel = PolygonTools.ET_InitializeProgDialog(pPDialog, pStepProgressor, pTrackCancel, lFCount, iStep, sTypeField, _
                                           sTypeFieldLong, True)
 
             pFCursor = pInFC.Search(Nothing, False)
@@ -583,7 +583,7 @@ Module SpatialTools
             GeoHelpers.ep(pFBuffer)
             GeoHelpers.ep(pFCursor)
 
-            Cancel = PolygonTools.ft(pPDialog, pStepProgressor, pTrackCancel)
+            Cancel = PolygonTools.ET_FinalizeProgDialog(pPDialog, pStepProgressor, pTrackCancel)
         End Try
     End Function
 
@@ -603,7 +603,7 @@ Module SpatialTools
 
         Try
             'Get the Target Product
-            sTProd = GeoHelpers.ea()
+            sTProd = GeoHelpers.GetDefaultWorkspaceType()
             ' Only the first three characters of the target product pick the set of match-option
             ' names. The two branches differ in how two of the options are renamed.
             If Left(sTProd, 3) = EmbeddedResources.gh(57687) Then
@@ -650,7 +650,7 @@ Module SpatialTools
                 sJoinType = EmbeddedResources.gh(57826)
             End If
 
-            sOutFC = DataElementHelpers.ca(pInFC, pJoinFC, sOutFName, sMatchO, sJoinType, dSearchTol, sOperation)
+            sOutFC = DataElementHelpers.SpatialJoinFeatureClasses(pInFC, pJoinFC, sOutFName, sMatchO, sJoinType, dSearchTol, sOperation)
             ET_SpatialJoin = sOutFC
         Catch ex As Exception
             InputDialogs.hm(Err.Description & GeoHelpers.dz(), EmbeddedResources.gh(57849) & lStep, False)
@@ -688,7 +688,7 @@ Module SpatialTools
 
         Try
             'Check output format
-            sOutWorkspaceType = WorkspaceHelpers.du(sOutFName)
+            sOutWorkspaceType = WorkspaceHelpers.GetOutputPath(sOutFName)
 
             Dim pGeoDS, pGeoDS1 As IGeoDataset
             Dim pSR, pSR1 As ISpatialReference
@@ -757,8 +757,8 @@ Module SpatialTools
             pFieldMapDic = New Dictionary(Of String, String)
 
             'Check transfer
-            sShapeField = GeoHelpers.dx(pInFC)
-            sShapeJoin = GeoHelpers.dx(pDistFC)
+            sShapeField = GeoHelpers.GetShapeFieldName(pInFC)
+            sShapeJoin = GeoHelpers.GetShapeFieldName(pDistFC)
 
             ' The output keeps the input's shape field name and spatial reference.
             pOutFC = WorkspaceHelpers.db(pInFC, sOutFName, sShapeField, EmbeddedResources.gh(51940), pFieldMapDic, pSR, GeoHelpers.eq(pInFC), GeoHelpers.er(pInFC))
@@ -767,8 +767,8 @@ Module SpatialTools
             End If
 
             'Add the distance and closest feature fields
-            Call WorkspaceHelpers.dp(pOutFC, EmbeddedResources.gh(58415), EmbeddedResources.gh(6794), 16, 5, EmbeddedResources.gh(6801), 0)
-            Call WorkspaceHelpers.dp(pOutFC, EmbeddedResources.gh(58430), EmbeddedResources.gh(46628), 8, 0, EmbeddedResources.gh(6801), 0)
+            Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(58415), EmbeddedResources.gh(6794), 16, 5, EmbeddedResources.gh(6801), 0)
+            Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(58430), EmbeddedResources.gh(46628), 8, 0, EmbeddedResources.gh(6801), 0)
 
 
             Dim iOff, iOffJ As Integer
@@ -788,7 +788,7 @@ Module SpatialTools
             Dim iStep As Integer
 
             iStep = GeoHelpers.ET_GetStep(iCheckCount)
-            Cancel = PolygonTools.fs(pPDialog, pStepProgressor, pTrackCancel, iCheckCount, iStep, sDistField, sStatusMessage, True)
+            Cancel = PolygonTools.ET_InitializeProgDialog(pPDialog, pStepProgressor, pTrackCancel, iCheckCount, iStep, sDistField, sStatusMessage, True)
 
             ' Here the progress check runs before the shape test, so every feature counts toward a
             ' step.
