@@ -6,7 +6,7 @@ Namespace ESRI.ArcGIS.Geometry
 
     ''' <summary>What every stand-in coordinate system shares: its WKT, parsed.</summary>
     Public MustInherit Class CoordinateSystemBase
-        Implements ISpatialReference
+        Implements ISpatialReference2
 
         ''' <summary>The WKT text as read ("" when unknown).</summary>
         Friend Wkt As String = ""
