@@ -305,9 +305,12 @@ Namespace ESRI.ArcGIS.Geodatabase
             Next
             Dim baseType = Choose(GeometryType, "Point", "MultiPoint", "PolyLine", "Polygon").ToString()
             Dim shapeType = CType([Enum].Parse(GetType(ShapeType), baseType & If(HasZ, "ZM", If(HasM, "M", ""))), ShapeType)
+            ' A feature without a shape is written as an empty geometry (a null shape).
+            Dim factory = NetTopologySuite.NtsGeometryServices.Instance.CreateGeometryFactory()
+            Dim empty = CType(Choose(GeometryType, factory.CreatePoint(), factory.CreateMultiPoint(), factory.CreateMultiLineString(), factory.CreateMultiPolygon()), NtsGeometry)
             Using writer = Shapefile.OpenWrite(Path, New Shapefiles.Writers.ShapefileWriterOptions(shapeType, dbfFields.ToArray()))
                 For Each row In Rows
-                    writer.Geometry = row.Shape
+                    writer.Geometry = If(row.Shape, empty)
                     For i = 2 To Fields.FieldCount - 1
                         Dim value = row.Values(i)
                         If IsDBNull(value) Then value = Nothing
