@@ -434,11 +434,28 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
+        ''' <summary>The box around all shapes (empty when there are none).</summary>
         Public ReadOnly Property Extent As IEnvelope Implements IGeoDataset.Extent
             Get
-                Throw New NotImplementedException()
+                Dim box As New NetTopologySuite.Geometries.Envelope
+                For Each row In Table.Rows
+                    If row.Shape IsNot Nothing Then box.ExpandToInclude(row.Shape.EnvelopeInternal)
+                Next
+                Dim result As New Envelope With {.SpatialReference = Table.SpatialReference}
+                If Not box.IsNull Then
+                    result.XMin = box.MinX : result.YMin = box.MinY : result.XMax = box.MaxX : result.YMax = box.MaxY
+                End If
+                Return result
             End Get
         End Property
+
+        ''' <summary>A new stand-in shape of this class (its Z/M awareness and spatial reference); Nothing for Nothing.</summary>
+        Friend Function ShapeOf(shape As NtsGeometry) As IGeometry
+            If shape Is Nothing Then Return Nothing
+            Dim result = FromNts(shape, Table.HasZ, Table.HasM)
+            result.SpatialReference = Table.SpatialReference
+            Return result
+        End Function
 
         Public ReadOnly Property Name As String Implements IDataset.Name
             Get
@@ -526,7 +543,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Else
                 _oid = row.Oid
                 _values = CType(row.Values.Clone(), Object())
-                If row.Shape IsNot Nothing Then _shape = FromNts(row.Shape, featureClass.Table.HasZ, featureClass.Table.HasM)
+                _shape = featureClass.ShapeOf(row.Shape)
             End If
         End Sub
 
@@ -542,7 +559,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         ''' <summary>An independent copy of the shape.</summary>
         Public ReadOnly Property ShapeCopy As IGeometry Implements IFeature.ShapeCopy
             Get
-                Return If(_shape Is Nothing, Nothing, FromNts(ToNts(_shape), _class.Table.HasZ, _class.Table.HasM))
+                Return _class.ShapeOf(ToNts(_shape))
             End Get
         End Property
 
