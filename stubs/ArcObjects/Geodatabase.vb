@@ -116,6 +116,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface IFields
         ReadOnly Property FieldCount As Integer
         ReadOnly Property Field(Index As Integer) As IField
+        Function FindField(Name As String) As Integer
     End Interface
 
     Public Interface IFieldsEdit
@@ -206,7 +207,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Set
         End Property
 
-        Public Function FindField(Name As String) As Integer Implements Global.ESRI.ArcGIS.Geodatabase.IFieldsEdit.FindField
+        Public Function FindField(Name As String) As Integer Implements Global.ESRI.ArcGIS.Geodatabase.IFields.FindField, Global.ESRI.ArcGIS.Geodatabase.IFieldsEdit.FindField
             Return _list.FindIndex(Function(f) f IsNot Nothing AndAlso String.Equals(f.Name, Name, StringComparison.OrdinalIgnoreCase))
         End Function
 
