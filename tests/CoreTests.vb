@@ -1,3 +1,4 @@
+Imports IOPath = System.IO.Path
 Imports System.IO
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.DataSourcesFile
@@ -13,7 +14,7 @@ Imports Xunit
 Public Class CoreTests
     Implements IDisposable
 
-    Private ReadOnly m_sFolder As String = Path.Combine(Path.GetTempPath(), "coretests_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_sFolder As String = IOPath.Combine(IOPath.GetTempPath(), "coretests_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_pCore As New ETGW_CoreClass
     Private ReadOnly m_pWizards As New WGTEGeneralFRClass
     Private m_sError As String = ""
@@ -58,7 +59,7 @@ Public Class CoreTests
     End Function
 
     Private Function OutPath(sName As String) As String
-        Return Path.Combine(m_sFolder, sName & ".shp")
+        Return IOPath.Combine(m_sFolder, sName & ".shp")
     End Function
 
     ''' <summary>Adds a feature; values go to the attribute fields in order.</summary>
@@ -106,7 +107,7 @@ Public Class CoreTests
     End Function
 
     Private Shared Function Value(pFeature As IFeature, sField As String) As Object
-        Return pFeature.Value(pFeature.Fields.FindField(sField))
+        Return pFeature.Value(CType(pFeature.Class, IFeatureClass).FindField(sField))
     End Function
 
     Private Shared Function MapWith(ParamArray pClasses() As IFeatureClass) As IMap
@@ -126,7 +127,7 @@ Public Class CoreTests
     Public Sub BatchDropZMCopiesEachLayerWithoutZM()
         Dim pRoads = NewClass("roads", esriGeometryType.esriGeometryPolyline, True, True, "NAME:S")
         Add(pRoads, Shape(New Polyline, Pt(0, 0, 5, 1), Pt(3, 4, 6, 2)), "A1")
-        Dim sOut = Path.Combine(m_sFolder, "out")
+        Dim sOut = IOPath.Combine(m_sFolder, "out")
         Directory.CreateDirectory(sOut)
 
         Assert.True(m_pCore.BatchDropZM(New IFeatureClass() {pRoads, Nothing}, sOut, "_2d", m_sError), m_sError)
@@ -252,7 +253,7 @@ Public Class CoreTests
         Dim pOut = m_pCore.SplitPolylineBasic(pLines, OutPath("split"), sSnapType, dRadius, m_sError)
 
         Assert.True(pOut IsNot Nothing, m_sError)
-        Assert.Equal(lPiecesOfFirst, Features(pOut).Count(Function(f) CInt(Value(f, "MY_OID")) = 0))
+        Assert.Equal(lPiecesOfFirst, Features(pOut).Where(Function(f) CInt(Value(f, "MY_OID")) = 0).Count())
     End Sub
 
     <Theory>

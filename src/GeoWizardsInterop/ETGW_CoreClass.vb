@@ -38,7 +38,7 @@ Partial Public Class ETGW_CoreClass
             For Each oLayer As Object In layers
                 Dim pInFC As IFeatureClass = TryCast(oLayer, IFeatureClass)
                 If pInFC Is Nothing Then Continue For
-                Dim sOutPath As String = Path.Combine(sOutWorkspace, CType(pInFC, IDataset).Name & sSuffix)
+                Dim sOutPath As String = System.IO.Path.Combine(sOutWorkspace, CType(pInFC, IDataset).Name & sSuffix)
                 If CopyWithoutZM(pInFC, sOutPath, "", sError) Is Nothing Then Return False
                 lCopied += 1
             Next
@@ -218,7 +218,7 @@ Partial Public Class ETGW_CoreClass
     Public Function SplitPolylineBasic(ByVal pLines As IFeatureClass, ByVal sOutFC As String, ByVal sSnapType As String, ByVal dRadius As Double, ByRef sLog As String) As IFeatureClass
         Try
             If Not CheckInput(pLines, sLog) Then Return Nothing
-            If Array.IndexOf({"NO_SNAP", "SNAP", "END", "VERTEX", "INTERSECTION"}, sSnapType) < 0 Then
+            If System.Array.IndexOf({"NO_SNAP", "SNAP", "END", "VERTEX", "INTERSECTION"}, sSnapType) < 0 Then
                 sLog = "Unknown snap type: " & sSnapType
                 Return Nothing
             End If
@@ -497,8 +497,8 @@ Partial Public Class ETGW_CoreClass
     ''' output already exists or cannot be made.
     ''' </summary>
     Friend Shared Function CreateOutput(ByVal sOutPath As String, ByVal geometryType As esriGeometryType, ByVal bZ As Boolean, ByVal bM As Boolean, ByVal pSR As ISpatialReference, ByVal pAttributeFields As List(Of IField), ByRef sError As String) As IFeatureClass
-        Dim sFolder As String = Path.GetDirectoryName(sOutPath)
-        Dim sName As String = Path.GetFileNameWithoutExtension(sOutPath)
+        Dim sFolder As String = System.IO.Path.GetDirectoryName(sOutPath)
+        Dim sName As String = System.IO.Path.GetFileNameWithoutExtension(sOutPath)
         If sName = "" OrElse Not Directory.Exists(sFolder) Then
             sError = "The output location " & sOutPath & " is not valid."
             Return Nothing
@@ -537,7 +537,7 @@ Partial Public Class ETGW_CoreClass
             If pValues IsNot Nothing AndAlso pValues.ContainsKey(pField.Name) Then
                 pBuffer.Value(j) = pValues(pField.Name)
             ElseIf pSource IsNot Nothing Then
-                Dim lSource As Integer = pSource.Fields.FindField(pField.Name)
+                Dim lSource As Integer = CType(pSource.Class, IFeatureClass).FindField(pField.Name)
                 If lSource >= 0 Then pBuffer.Value(j) = pSource.Value(lSource)
             End If
         Next
