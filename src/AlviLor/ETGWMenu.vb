@@ -28,18 +28,18 @@ Public NotInheritable Class ETGWMenu : Inherits BaseMenu
 
     ' Items are found by these ProgId strings, so each must equal the ProgId a command class
     ' registers under.
-    MyBase.AddItem("VelriVan101.ETGWCommand")
+    MyBase.AddItem("VelriVan.ETGWCommand")
     MyBase.BeginGroup()
 
     MyBase.AddItem("VelriVan101.ETGWSetup")
-    MyBase.AddItem("VelriVan101.ETGWRegister")
+    MyBase.AddItem("VelriVan.ETGWRegister")
     ' Evaluated once, when the menu is constructed. The options entry reflects AppState.IsActive
     ' at that moment only.
     If Not AppState.IsActive = True Then
-      MyBase.AddItem("VelriVan101.ETFOptions")
+      MyBase.AddItem("VelriVan.ETGWSettings")
     End If
     MyBase.BeginGroup()
-    MyBase.AddItem("VelriVan101.ETGWHelp")
+    MyBase.AddItem("VelriVan.ETGWHelp")
 
   End Sub
 

@@ -212,16 +212,16 @@ Public Class FeaturesToEHPolygonsWizard
         End If
 
         If ok Then
-            frm.gyg.Text = "There were no problems"
+            frm.lblTitle.Text = "There were no problems"
             Call InputDialogs.hm(EmbeddedResources.gh(83470), pTitle, True)
             Call InputDialogs.hm(EmbeddedResources.gh(83379), "", False)
         Else
             ' A failed run that leaves no callback text still gets a generic message in the result
             ' window.
             If strCallback = String.Empty Then
-                frm.gyg.Text = "Problems analyzing input parameters."
+                frm.lblTitle.Text = "Problems analyzing input parameters."
             Else
-                frm.gyg.Text = strCallback
+                frm.lblTitle.Text = strCallback
             End If
             Call InputDialogs.hm(EmbeddedResources.gh(83364), pTitle, True)
             Call InputDialogs.hm(EmbeddedResources.gh(83379), "", False)

@@ -20,6 +20,15 @@ Public Class frmETGWCommand
     End Property
 
     ''' <summary>
+    ''' The control the toolbar embeds: the panel, whose click opens AlternativeForm.
+    ''' </summary>
+    Public ReadOnly Property DocumentWindow() As System.Windows.Forms.Control
+        Get
+            Return EtgwPanel
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Unlike the panel, this path skips the edit-state check and the error message.
     ''' </summary>
     Private Sub RunButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RunButton.Click
