@@ -97,8 +97,7 @@ Partial Class Wizard
         '
         'Wizard
         '
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
         Me.Controls.Add(Me.lblTitle)
         Me.Controls.Add(Me.labDescription)
         Me.Controls.Add(Me.lblHelpText)
