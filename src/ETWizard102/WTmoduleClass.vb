@@ -145,7 +145,7 @@ Public Class WTmoduleClass
                                        ByVal sOwner As String, ByRef sMessage As String, ByRef iCancel As Integer) As IFeatureClass
         Dim sIdField As String = PolygonTools.c_POLY_FID
         If sTarget = PolygonTools.c_pntFeaturesFCOwner Then
-            sOutName = Path.Combine(Path.GetTempPath(), "poly" & Guid.NewGuid().ToString("N").Substring(0, 6))
+            sOutName = IO.Path.Combine(IO.Path.GetTempPath(), "poly" & Guid.NewGuid().ToString("N").Substring(0, 6))
         ElseIf sTarget <> PolygonTools.c_pntFCOwner Then
             sIdField = sTarget
         End If

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
@@ -18,7 +17,7 @@ Partial Module GeoHelpers
   ''' <summary>The full path of the feature class: its workspace path and its name.</summary>
   Public Function GetFeatureClassPath(ByVal pFC As IFeatureClass) As String
     Dim pDataset As IDataset = CType(pFC, IDataset)
-    Return Path.Combine(pDataset.Workspace.PathName, pDataset.Name)
+    Return IO.Path.Combine(pDataset.Workspace.PathName, pDataset.Name)
   End Function
 
   ''' <summary>

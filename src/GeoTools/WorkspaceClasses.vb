@@ -1,4 +1,3 @@
-Imports System.IO
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports GeoWizardsInterop
@@ -48,7 +47,7 @@ Partial Module WorkspaceHelpers
     End Select
     Dim sError As String = ""
     Dim pFC As IFeatureClass = ETGW_CoreClass.CreateOutput(sOutName, geometryType, bZ, bM, pSR, New List(Of IField), sError)
-    If pFC Is Nothing Then Throw New IOException(sError)
+    If pFC Is Nothing Then Throw New IO.IOException(sError)
     Return pFC
   End Function
 
@@ -86,7 +85,7 @@ Partial Module WorkspaceHelpers
 
   ''' <summary>The full path of the output feature class named sOutName.</summary>
   Public Function GetOutputPath(ByVal sOutName As String) As String
-    Return Path.GetFullPath(sOutName)
+    Return IO.Path.GetFullPath(sOutName)
   End Function
 
   ''' <summary>
@@ -106,7 +105,7 @@ Partial Module WorkspaceHelpers
     Dim pTrkCancel As ESRI.ArcGIS.esriSystem.ITrackCancel = Nothing
     Try
       Dim sError As String = ""
-      Dim sTemp As String = Path.Combine(Path.GetTempPath(), "tmp" & Guid.NewGuid().ToString("N").Substring(0, 7))
+      Dim sTemp As String = IO.Path.Combine(IO.Path.GetTempPath(), "tmp" & Guid.NewGuid().ToString("N").Substring(0, 7))
       Dim pIdFields As New List(Of IField) From {ETGW_CoreClass.NewField(sIdField, esriFieldType.esriFieldTypeInteger)}
       Dim pOutFC As IFeatureClass = ETGW_CoreClass.CreateOutput(sTemp, pSourceFC.ShapeType, bZ, bM, pSR, pIdFields, sError)
       If pOutFC Is Nothing Then
@@ -146,13 +145,13 @@ Partial Module WorkspaceHelpers
 
   ''' <summary>The workspace of the output: its folder (the stand-in has no enterprise geodatabase).</summary>
   Public Function GetEnterpriseGDBPath(ByVal sOutName As String) As String
-    Return Path.GetDirectoryName(GetOutputPath(sOutName))
+    Return IO.Path.GetDirectoryName(GetOutputPath(sOutName))
   End Function
 
   ''' <summary>A new name in the workspace for an intermediate result of sOutName, never sOutName itself.</summary>
   Public Function GetQualifiedName(ByVal sWorkspacePath As String, ByVal sOutName As String) As String
-    Dim sBase As String = Left(Path.GetFileNameWithoutExtension(sOutName), 8)
-    Return Path.Combine(sWorkspacePath, sBase & "_" & Guid.NewGuid().ToString("N").Substring(0, 6))
+    Dim sBase As String = Left(IO.Path.GetFileNameWithoutExtension(sOutName), 8)
+    Return IO.Path.Combine(sWorkspacePath, sBase & "_" & Guid.NewGuid().ToString("N").Substring(0, 6))
   End Function
 
   ''' <summary>Deletes the feature class from disk; Nothing and failures are ignored.</summary>
