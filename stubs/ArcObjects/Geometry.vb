@@ -1,6 +1,5 @@
 ' Stand-in for ESRI ArcObjects (ESRI.ArcGIS.Geometry): the types and members that the add-in calls, not ArcObjects itself.
 ' Interfaces inherit as in the COM type library (the .NET interop flattens them); the classes hand the work on to NetTopologySuite.
-Imports ESRI.ArcGIS.esriSystem
 
 Namespace ESRI.ArcGIS.Geometry
 

@@ -200,7 +200,7 @@ Namespace ESRI.ArcGIS.Geometry
     End Class
 
     ''' <summary>A bounding box.</summary>
-    Public Class Envelope
+    Friend Class Envelope
         Inherits GeometryBase
         Implements IEnvelope
 
@@ -493,7 +493,7 @@ Namespace ESRI.ArcGIS.Geometry
     End Class
 
     ''' <summary>A straight segment between two vertices.</summary>
-    Public Class Line
+    Friend Class Line
         Inherits CurveGeometry
         Implements ISegment
 
@@ -506,7 +506,7 @@ Namespace ESRI.ArcGIS.Geometry
     End Class
 
     ''' <summary>One part of a polyline.</summary>
-    Public Class Path
+    Friend Class Path
         Inherits CurveGeometry
         Implements IPath
 
@@ -519,7 +519,7 @@ Namespace ESRI.ArcGIS.Geometry
     End Class
 
     ''' <summary>One ring of a polygon.</summary>
-    Public Class Ring
+    Friend Class Ring
         Inherits CurveGeometry
         Implements IRing
 

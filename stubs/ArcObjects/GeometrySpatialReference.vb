@@ -5,7 +5,7 @@ Imports System.Globalization
 Namespace ESRI.ArcGIS.Geometry
 
     ''' <summary>What every stand-in coordinate system shares: its WKT, parsed.</summary>
-    Public MustInherit Class CoordinateSystemBase
+    Friend MustInherit Class CoordinateSystemBase
         Implements ISpatialReference2
 
         ''' <summary>The WKT text as read ("" when unknown).</summary>
@@ -37,12 +37,12 @@ Namespace ESRI.ArcGIS.Geometry
 
     End Class
 
-    Public Class UnknownCoordinateSystem
+    Friend Class UnknownCoordinateSystem
         Inherits CoordinateSystemBase
         Implements IUnknownCoordinateSystem
     End Class
 
-    Public Class GeographicCoordinateSystem
+    Friend Class GeographicCoordinateSystem
         Inherits CoordinateSystemBase
         Implements IGeographicCoordinateSystem2
 
@@ -62,7 +62,7 @@ Namespace ESRI.ArcGIS.Geometry
 
     End Class
 
-    Public Class ProjectedCoordinateSystem
+    Friend Class ProjectedCoordinateSystem
         Inherits CoordinateSystemBase
         Implements IProjectedCoordinateSystem
 
@@ -95,7 +95,7 @@ Namespace ESRI.ArcGIS.Geometry
 
     End Class
 
-    Public Class PrimeMeridian
+    Friend Class PrimeMeridian
         Implements IPrimeMeridian
 
         Friend Sub New(longitude As Double)
@@ -105,7 +105,7 @@ Namespace ESRI.ArcGIS.Geometry
         Public ReadOnly Property Longitude As Double Implements IPrimeMeridian.Longitude
     End Class
 
-    Public Class AngularUnit
+    Friend Class AngularUnit
         Implements IAngularUnit
 
         Friend Sub New(factoryCode As Integer)
@@ -115,7 +115,7 @@ Namespace ESRI.ArcGIS.Geometry
         Public ReadOnly Property FactoryCode As Integer Implements IAngularUnit.FactoryCode
     End Class
 
-    Public Class Projection
+    Friend Class Projection
         Implements IProjection
 
         Friend Sub New(factoryCode As Integer)
