@@ -8,7 +8,7 @@ Public Class FeaturesToEHPolygonsWizard
 
 #Region "My variables"
     Dim m_pOutpuFeatureclassName As AppState.ClassInfo
-    Dim ET1 As GeoWizardsInterop.WGTEGeneralFR
+    Dim ET1 As GeoWizardsInterop.WGTEGeneralFRClass
     Dim sFun As String
 #End Region
 
@@ -62,7 +62,7 @@ Public Class FeaturesToEHPolygonsWizard
         End If
 
         'Create the instance of the class WGTEGeneralFR
-        ET1 = New GeoWizardsInterop.WGTEGeneralFR
+        ET1 = New GeoWizardsInterop.WGTEGeneralFRClass
 
         If sFun = EmbeddedResources.gh(73049) Then
             Me.OrientationGroup.Visible = False
@@ -212,16 +212,16 @@ Public Class FeaturesToEHPolygonsWizard
         End If
 
         If ok Then
-            frm.gyg.Text = "There were no problems"
+            frm.lblTitle.Text = "There were no problems"
             Call InputDialogs.hm(EmbeddedResources.gh(83470), pTitle, True)
             Call InputDialogs.hm(EmbeddedResources.gh(83379), "", False)
         Else
             ' A failed run that leaves no callback text still gets a generic message in the result
             ' window.
             If strCallback = String.Empty Then
-                frm.gyg.Text = "Problems analyzing input parameters."
+                frm.lblTitle.Text = "Problems analyzing input parameters."
             Else
-                frm.gyg.Text = strCallback
+                frm.lblTitle.Text = strCallback
             End If
             Call InputDialogs.hm(EmbeddedResources.gh(83364), pTitle, True)
             Call InputDialogs.hm(EmbeddedResources.gh(83379), "", False)
