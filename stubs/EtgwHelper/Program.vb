@@ -195,7 +195,9 @@ Module Program
             Dim sites = If(dSpacing > 0, NetTopologySuite.Densify.Densifier.Densify(shape, dSpacing), shape).Coordinates
             Dim builder As New VoronoiDiagramBuilder()
             builder.SetSites(sites.Distinct().ToList())
-            Dim edges = builder.GetDiagram(Factory)
+            ' The unclipped cells: clipping them to an envelope can fail on the many cocircular points of
+            ' straight densified boundaries, and the edges outside the polygon are dropped below anyway.
+            Dim edges = Factory.BuildGeometry(builder.GetSubdivision().GetVoronoiCellPolygons(Factory))
             Dim inside = NetTopologySuite.Geometries.Prepared.PreparedGeometryFactory.Prepare(shape)
             Dim boundary = shape.Boundary
             Dim seen As New HashSet(Of LineSegment)
