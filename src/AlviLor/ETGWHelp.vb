@@ -87,7 +87,7 @@ Public NotInheritable Class ETGWHelp : Inherits BaseCommand
 
     ' HelpLocate receives 0 and the page name; it decides how both are resolved. Only index.html
     ' is ever requested from here.
-    HelpLauncher.HelpLocate(0, "index.html")
+    HelpLauncher.OpenHTMLHelp(0, "index.html")
 
   End Sub
 

@@ -71,7 +71,7 @@ Public NotInheritable Class ETGWRequest
 
     ' A callback that is raised during the application initialization. It can be used to check for a license.
     Public Overrides Sub OnCreate(ByVal hook As Object)
-        RegistryNative.Initialize()
+        RegistryNative.FillValue()
         ' If this weighted sum of indexes is not 28, the command stays disabled and the hook is
         ' never stored, so m_application remains Nothing.
         If Not (2 * RegistryNative.FirstIndexes(5) + RegistryNative.FirstIndexes(2) + RegistryNative.FirstIndexes(9) + 2 * RegistryNative.FirstIndexes(8) = 28) Then
@@ -112,7 +112,7 @@ Public NotInheritable Class ETGWRequest
                 Dim frmLM As New ETGWLM
                 ' Left and top are applied only when this returns True. Otherwise the form keeps
                 ' its own start position.
-                If GeoHelpers.OpenFormInTopLeft(left, top, frmLM.Width, frmLM.Height) Then
+                If GeoHelpers.GetFormXY(left, top, frmLM.Width, frmLM.Height) Then
                     frmLM.Left = left : frmLM.Top = top
                 End If
                 frmLM.ShowDialog()

@@ -76,7 +76,7 @@ Public NotInheritable Class ETGWSettings
         ' form is closed.
         Dim frm As New etgw_settings
         If Not frm Is Nothing And frm.IsDisposed = False Then
-            If GeoHelpers.OpenFormInTopLeft(left, top, frm.Width, frm.Height) Then
+            If GeoHelpers.GetFormXY(left, top, frm.Width, frm.Height) Then
                 frm.Left = left : frm.Top = top
             End If
             Dim result As DialogResult = frm.ShowDialog()

@@ -80,7 +80,7 @@ Public NotInheritable Class ETGWViewlog
         Dim frm As New ETGWViewlogFR
 
         If Not frm Is Nothing And frm.IsDisposed = False Then
-            If GeoHelpers.OpenFormInTopLeft(left, top, frm.Width, frm.Height) Then
+            If GeoHelpers.GetFormXY(left, top, frm.Width, frm.Height) Then
                 frm.Left = left : frm.Top = top
             End If
             Dim result As DialogResult = frm.ShowDialog()

@@ -168,7 +168,7 @@ Public Class ET_GPBatchDropZM
         Dim Outfile As String
 
         Try
-            GeoHelpers.WizardStart()
+            GeoHelpers.FillValue()
 
             Dim i As Integer
 
@@ -301,12 +301,12 @@ Public Class ET_GPBatchDropZM
             ' When this check fails, the tool shows a message and returns without adding anything
             ' to the geoprocessing messages.
             If (Not (2 * RegistryNative.SecondIndexes(5) + RegistryNative.SecondIndexes(2) + RegistryNative.SecondIndexes(9) = 10)) Then
-                Call GeoHelpers.ShowCritical(EmbeddedResources.GetString(214))
+                Call GeoHelpers.ShowLicenseMessage(EmbeddedResources.GetString(214))
                 Exit Sub
             End If
 
             Dim Dummy As String = ""
-            AppState.CheckState()
+            AppState.InitProgress()
             ' On False, the text in Dummy is reported as the error, and nothing else is added to
             ' the messages.
             If (Not (ETWizard.BatchDropZM(CType(layers, System.Array), Outfile, thisSuffix, Dummy))) Then

@@ -41,13 +41,13 @@ Public Class ET_GPMeasurePoints
 #Region "IGPFunction Members"
     Private ReadOnly Property IGPFunction_DisplayName() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DisplayName
         Get
-            Return EmbeddedResources.gh(17284) '"Measure Points"
+            Return EmbeddedResources.GetString(17284) '"Measure Points"
         End Get
     End Property
 
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return NameFactory.bx(36)
+            Return NameFactory.CreateFunctionName(36)
         End Get
     End Property
 
@@ -62,7 +62,7 @@ Public Class ET_GPMeasurePoints
     Private ReadOnly Property IGPFunction_HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
         Get
             Dim lresult As String
-            lresult = AppLocation.AppContext.Info.DirectoryPath & EmbeddedResources.gh(59519)
+            lresult = My.Application.Info.DirectoryPath & EmbeddedResources.GetString(59519)
 
             Return lresult
         End Get
@@ -70,13 +70,13 @@ Public Class ET_GPMeasurePoints
 
     Private ReadOnly Property IGPFunction_MetadataFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.MetadataFile
         Get
-            Return EmbeddedResources.gh(110826)
+            Return EmbeddedResources.GetString(110826)
         End Get
     End Property
 
     Private ReadOnly Property IGPFunction_Name() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Name
         Get
-            Return EmbeddedResources.gh(3335) ' "ET_GPMeasurePoints"
+            Return EmbeddedResources.GetString(3335) ' "ET_GPMeasurePoints"
         End Get
     End Property
 
@@ -125,8 +125,8 @@ Public Class ET_GPMeasurePoints
                 lgpParameter.Domain = featureDomain
                 lgpParameter.Value = New GPFeatureLayer
                 lgpParameter.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                lgpParameter.DisplayName = EmbeddedResources.gh(83567)
-                lgpParameter.Name = EmbeddedResources.gh(83594)
+                lgpParameter.DisplayName = EmbeddedResources.GetString(83567)
+                lgpParameter.Name = EmbeddedResources.GetString(83594)
                 lgpParameter.Enabled = True
                 lgpParameter.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
                 araParameters.Add(lgpParameter)
@@ -141,8 +141,8 @@ Public Class ET_GPMeasurePoints
                 lgpParameter.Domain = featureDomain
                 lgpParameter.Value = New GPFeatureLayer
                 lgpParameter.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                lgpParameter.DisplayName = EmbeddedResources.gh(101182)
-                lgpParameter.Name = EmbeddedResources.gh(101217)
+                lgpParameter.DisplayName = EmbeddedResources.GetString(101182)
+                lgpParameter.Name = EmbeddedResources.GetString(101217)
                 lgpParameter.Enabled = True
                 lgpParameter.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
                 araParameters.Add(lgpParameter)
@@ -153,9 +153,9 @@ Public Class ET_GPMeasurePoints
                 lgpParameter.DataType = New DEFeatureClassType
                 lgpParameter.Value = New DEFeatureClass
                 lgpParameter.Direction = esriGPParameterDirection.esriGPParameterDirectionOutput
-                lgpParameter.DisplayName = EmbeddedResources.gh(83621) '"Output Points"
+                lgpParameter.DisplayName = EmbeddedResources.GetString(83621) '"Output Points"
                 lgpParameter.Enabled = True
-                lgpParameter.Name = EmbeddedResources.gh(83662)
+                lgpParameter.Name = EmbeddedResources.GetString(83662)
                 lgpParameter.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
                 araParameters.Add(lgpParameter)
 
@@ -164,9 +164,9 @@ Public Class ET_GPMeasurePoints
                 lgpParameter.DataType = New GPDoubleType
                 lgpParameter.Value = New GPDouble
                 lgpParameter.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                lgpParameter.DisplayName = EmbeddedResources.gh(110871) '"Measure Points Every"
+                lgpParameter.DisplayName = EmbeddedResources.GetString(110871) '"Measure Points Every"
                 lgpParameter.Enabled = True
-                lgpParameter.Name = EmbeddedResources.gh(84971)
+                lgpParameter.Name = EmbeddedResources.GetString(84971)
                 lgpParameter.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
                 araParameters.Add(lgpParameter)
 
@@ -175,9 +175,9 @@ Public Class ET_GPMeasurePoints
                 lgpParameter.DataType = New GPSpatialReferenceType
                 lgpParameter.Value = New GPSpatialReference
                 lgpParameter.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                lgpParameter.DisplayName = EmbeddedResources.gh(94944) '"Spatial Reference"
+                lgpParameter.DisplayName = EmbeddedResources.GetString(94944) '"Spatial Reference"
                 lgpParameter.Enabled = True
-                lgpParameter.Name = EmbeddedResources.gh(95005)
+                lgpParameter.Name = EmbeddedResources.GetString(95005)
                 ' Optional. An empty value keeps the coordinate system of the input points.
                 lgpParameter.ParameterType = esriGPParameterType.esriGPParameterTypeOptional
                 araParameters.Add(lgpParameter)
@@ -206,7 +206,7 @@ Public Class ET_GPMeasurePoints
         gpMessages = New GPMessages
 
         Try
-            GeoHelpers.fi()
+            GeoHelpers.FillValue()
 
             ' The parameter definitions are built once and reused on later validations.
             If (gpvParameters Is Nothing) Then
@@ -230,7 +230,7 @@ Public Class ET_GPMeasurePoints
                         If gpUtilities.Exists(gpValue) = True Then
                             'Get the Tablename
                             Dim tableName As String = gpValue.GetAsText
-                            If tableName.Contains(EmbeddedResources.gh(44921)) Then tableName = PathHelper.cl(tableName)
+                            If tableName.Contains(EmbeddedResources.GetString(44921)) Then tableName = PathHelper.GetGdbPath(tableName)
 
                             ' inPointsFC is set only here, at index 0. The coordinate-system
                             ' checks for index 1 and index 4 depend on this loop running in index
@@ -243,13 +243,13 @@ Public Class ET_GPMeasurePoints
                         If gpUtilities.Exists(gpValue) = True Then
                             'Get the Tablename
                             Dim tableName As String = gpValue.GetAsText
-                            If tableName.Contains(EmbeddedResources.gh(44921)) Then tableName = PathHelper.cl(tableName)
+                            If tableName.Contains(EmbeddedResources.GetString(44921)) Then tableName = PathHelper.GetGdbPath(tableName)
 
                             gpUtilities.DecodeFeatureLayer(gpValue, featureclass_inPolygon, Nothing)
 
                             'Check the geometry type of the input featureclass
-                            If Not (GeoHelpers.eq(featureclass_inPolygon) Or GeoHelpers.er(featureclass_inPolygon)) Then
-                                gpMessages.ReplaceError(counter, 2, gpParameter.DisplayName & EmbeddedResources.gh(88708))
+                            If Not (GeoHelpers.IsZAware(featureclass_inPolygon) Or GeoHelpers.IsMAware(featureclass_inPolygon)) Then
+                                gpMessages.ReplaceError(counter, 2, gpParameter.DisplayName & EmbeddedResources.GetString(88708))
                                 Return gpMessages
                             End If
 
@@ -264,8 +264,8 @@ Public Class ET_GPMeasurePoints
                                 ' A coordinate-system mismatch between the two inputs is a
                                 ' blocking error. The same mismatch at the optional spatial
                                 ' reference (index 4) is only a warning.
-                                If GeoHelpers.ef(pTargetSpatialReference, pInputSpatialReference) = False Then
-                                    gpMessages.ReplaceError(counter, 2, EmbeddedResources.gh(82770)) '"The inputfeatureclasses have different coordinate systems!")
+                                If GeoHelpers.IsSameSpatialReference(pTargetSpatialReference, pInputSpatialReference) = False Then
+                                    gpMessages.ReplaceError(counter, 2, EmbeddedResources.GetString(82770)) '"The inputfeatureclasses have different coordinate systems!")
                                     Return gpMessages
                                 End If
                             End If
@@ -274,8 +274,8 @@ Public Class ET_GPMeasurePoints
                     ElseIf counter = 2 Then
                         'Output Featureclass
                         Dim tableName As String = gpValue.GetAsText
-                        If tableName.Contains(EmbeddedResources.gh(44921)) Then tableName = PathHelper.cl(tableName)
-                        Dim workspaceName As String = WorkspaceHelpers.dt(tableName)
+                        If tableName.Contains(EmbeddedResources.GetString(44921)) Then tableName = PathHelper.GetGdbPath(tableName)
+                        Dim workspaceName As String = WorkspaceHelpers.GetWorkspaceType(tableName)
 
                         ' An empty workspace name means no output schema is prepared in this pass.
                         If Not workspaceName = String.Empty Then
@@ -302,12 +302,12 @@ Public Class ET_GPMeasurePoints
 
                             ' The workspace kind decides how the fields are converted. Any other
                             ' kind is an error.
-                            If workspaceName = EmbeddedResources.gh(45194) Then
-                                outFieldsObject = WorkspaceHelpers.dj(CType(outFields, IFields), Nothing)
-                            ElseIf workspaceName = EmbeddedResources.gh(45304) Or workspaceName = EmbeddedResources.gh(45396) Then
-                                outFieldsObject = WorkspaceHelpers.di(CType(outFields, IFields))
+                            If workspaceName = EmbeddedResources.GetString(45194) Then
+                                outFieldsObject = WorkspaceHelpers.GetStandardFields(CType(outFields, IFields), Nothing)
+                            ElseIf workspaceName = EmbeddedResources.GetString(45304) Or workspaceName = EmbeddedResources.GetString(45396) Then
+                                outFieldsObject = WorkspaceHelpers.GetWorkstationFields(CType(outFields, IFields))
                             Else
-                                gpMessages.ReplaceError(counter, 2, gpParameter.DisplayName & EmbeddedResources.gh(84198)) '" - Can only be written to coverage or geodatabase!"
+                                gpMessages.ReplaceError(counter, 2, gpParameter.DisplayName & EmbeddedResources.GetString(84198)) '" - Can only be written to coverage or geodatabase!"
                                 Return gpMessages
                             End If
 
@@ -319,22 +319,22 @@ Public Class ET_GPMeasurePoints
                             ' FindField returns -1 when a field is missing. Each extra field is
                             ' added only when absent, so an input field with the same name is
                             ' reused rather than duplicated.
-                            Dim fieldIndex As Long = outFields.FindField(EmbeddedResources.gh(46617)) '"RouteID"
+                            Dim fieldIndex As Long = outFields.FindField(EmbeddedResources.GetString(46617)) '"RouteID"
                             If fieldIndex = -1 Then
                                 'If the Attribute RouteID does not exist, add the ID-Field to the output points 
                                 Dim fieldName As IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
-                                fieldName.Name_2 = EmbeddedResources.gh(46617) '"RouteID"
+                                fieldName.Name_2 = EmbeddedResources.GetString(46617) '"RouteID"
                                 fieldName.Type_2 = esriFieldType.esriFieldTypeInteger
                                 outFields.AddField(fieldName)
                             End If
 
                             ' M_VALUE is added only when the input points carry M values.
                             If inputFeatureClass.HasM = True Then
-                                fieldIndex = outFields.FindField(EmbeddedResources.gh(91578)) 'M_VALUE
+                                fieldIndex = outFields.FindField(EmbeddedResources.GetString(91578)) 'M_VALUE
                                 If fieldIndex = -1 Then
                                     'Add M-Field
                                     Dim fieldName As IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
-                                    fieldName.Name_2 = EmbeddedResources.gh(91578) 'M_VALUE
+                                    fieldName.Name_2 = EmbeddedResources.GetString(91578) 'M_VALUE
                                     fieldName.Type_2 = esriFieldType.esriFieldTypeDouble
                                     outFields.AddField(fieldName)
                                 End If
@@ -342,36 +342,36 @@ Public Class ET_GPMeasurePoints
 
                             ' Z_VALUE is added only when the input points carry Z values.
                             If inputFeatureClass.HasZ = True Then
-                                fieldIndex = outFields.FindField(EmbeddedResources.gh(91569)) 'Z_VALUE
+                                fieldIndex = outFields.FindField(EmbeddedResources.GetString(91569)) 'Z_VALUE
                                 If fieldIndex = -1 Then
                                     'Add Z-Field
                                     Dim fieldName As IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
-                                    fieldName.Name_2 = EmbeddedResources.gh(91569) 'Z_VALUE
+                                    fieldName.Name_2 = EmbeddedResources.GetString(91569) 'Z_VALUE
                                     fieldName.Type_2 = esriFieldType.esriFieldTypeDouble
                                     outFields.AddField(fieldName)
                                 End If
                             End If
 
-                            fieldIndex = outFields.FindField(EmbeddedResources.gh(110904)) 'L_Total
+                            fieldIndex = outFields.FindField(EmbeddedResources.GetString(110904)) 'L_Total
                             If fieldIndex = -1 Then
                                 Dim fieldName As IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
-                                fieldName.Name_2 = EmbeddedResources.gh(110904) 'L_Total
+                                fieldName.Name_2 = EmbeddedResources.GetString(110904) 'L_Total
                                 fieldName.Type_2 = esriFieldType.esriFieldTypeDouble
                                 outFields.AddField(fieldName)
                             End If
 
-                            fieldIndex = outFields.FindField(EmbeddedResources.gh(109303)) 'L_Current
+                            fieldIndex = outFields.FindField(EmbeddedResources.GetString(109303)) 'L_Current
                             If fieldIndex = -1 Then
                                 Dim fieldName As IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
-                                fieldName.Name_2 = EmbeddedResources.gh(109303) 'L_Current
+                                fieldName.Name_2 = EmbeddedResources.GetString(109303) 'L_Current
                                 fieldName.Type_2 = esriFieldType.esriFieldTypeDouble
                                 outFields.AddField(fieldName)
                             End If
 
-                            fieldIndex = outFields.FindField(EmbeddedResources.gh(58415)) 'Angle to Origin
+                            fieldIndex = outFields.FindField(EmbeddedResources.GetString(58415)) 'Angle to Origin
                             If fieldIndex = -1 Then
                                 Dim fieldName As IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
-                                fieldName.Name_2 = EmbeddedResources.gh(58415) 'Angle to Origin
+                                fieldName.Name_2 = EmbeddedResources.GetString(58415) 'Angle to Origin
                                 fieldName.Type_2 = esriFieldType.esriFieldTypeDouble
                                 outFields.AddField(fieldName)
                             End If
@@ -405,10 +405,10 @@ Public Class ET_GPMeasurePoints
                             Dim pTargetDS As IGeoDataset = inPointsFC
                             Dim pTargetSpatialReference As ISpatialReference = pTargetDS.SpatialReference
 
-                            If GeoHelpers.ef(pTargetSpatialReference, poSpatialReference) = False Then
+                            If GeoHelpers.IsSameSpatialReference(pTargetSpatialReference, poSpatialReference) = False Then
                                 ' Warning only. Execute then drops the chosen reference and keeps
                                 ' the one of the input points.
-                                gpMessages.ReplaceWarning(counter, EmbeddedResources.gh(110917))
+                                gpMessages.ReplaceWarning(counter, EmbeddedResources.GetString(110917))
                             End If
                         End If
                     End If
@@ -418,7 +418,7 @@ Public Class ET_GPMeasurePoints
         Catch ex As Exception
             ' Any exception becomes a single error carrying its description, and the messages
             ' gathered so far are returned.
-            gpMessages.AddError(2, EmbeddedResources.gh(83009) & Err.Description & EmbeddedResources.gh(83016)) '"Cannot validate. ("" - "")")
+            gpMessages.AddError(2, EmbeddedResources.GetString(83009) & Err.Description & EmbeddedResources.GetString(83016)) '"Cannot validate. ("" - "")")
         End Try
         Return gpMessages
     End Function
@@ -474,10 +474,10 @@ Public Class ET_GPMeasurePoints
             ' create it again.
             If gpUtilities.Exists(gpValue) = True Then
                 If overwriteOutputOption.OverwriteOutput = True Then
-                    message.AddWarning(outStr & EmbeddedResources.gh(83035)) '" - Already existing output will be overwritten!")
+                    message.AddWarning(outStr & EmbeddedResources.GetString(83035)) '" - Already existing output will be overwritten!")
                     gpUtilities.Delete(gpValue)
                 Else
-                    message.AddError(2, outStr & EmbeddedResources.gh(83098)) '" - Output already exists")
+                    message.AddError(2, outStr & EmbeddedResources.GetString(83098)) '" - Output already exists")
                 End If
             End If
 
@@ -512,8 +512,8 @@ Public Class ET_GPMeasurePoints
                 ' When the chosen reference differs from the input points, it is set back to
                 ' Nothing. The output then keeps the input coordinate system, and a warning is
                 ' added.
-                If GeoHelpers.ef(pTargetSpatialReference, pSpatialReference) = False Then
-                    message.AddWarning(EmbeddedResources.gh(96167)) '"The selected coordinate system does not fit to the coordinate system from the input featureclass. Using the coordinate system from the input.")
+                If GeoHelpers.IsSameSpatialReference(pTargetSpatialReference, pSpatialReference) = False Then
+                    message.AddWarning(EmbeddedResources.GetString(96167)) '"The selected coordinate system does not fit to the coordinate system from the input featureclass. Using the coordinate system from the input.")
                     pSpatialReference = Nothing
                 End If
             End If
@@ -523,14 +523,14 @@ Public Class ET_GPMeasurePoints
             If Not (2 * RegistryNative.SecondIndexes(5) + RegistryNative.SecondIndexes(2) + RegistryNative.SecondIndexes(9) = 10) Then
                 ' On a failed check, this returns before MeasurePoints runs and without adding a
                 ' geoprocessing error.
-                Dim bool As Boolean = GeoHelpers.fh(EmbeddedResources.gh(214))
+                Dim bool As Boolean = GeoHelpers.ShowLicenseMessage(EmbeddedResources.GetString(214))
                 Exit Sub
             End If
             '-------------------------------------------------------------------------------------------------------
 
             Dim errMsg As String = String.Empty
 
-            AppState.ha()
+            AppState.InitProgress()
 
             'Measure Points Function
             Dim m_pOutFC As IFeatureClass = meODWGCreatorCore.MeasurePoints(inFeatureclass, inPolygon, outStr, measureEvery, pSpatialReference, errMsg)
@@ -538,14 +538,14 @@ Public Class ET_GPMeasurePoints
 
             ' A Nothing result counts as failure, and errMsg is appended to the error text.
             If m_pOutFC Is Nothing Then
-                message.AddError(2, EmbeddedResources.gh(111181) & errMsg)
+                message.AddError(2, EmbeddedResources.GetString(111181) & errMsg)
                 Exit Sub
             End If
 
 
         Catch ex As Exception
             ' Any exception during the run is reported as one error with its description.
-            message.AddError(2, EmbeddedResources.gh(111272) & Err.Description)
+            message.AddError(2, EmbeddedResources.GetString(111272) & Err.Description)
         End Try
     End Sub
 

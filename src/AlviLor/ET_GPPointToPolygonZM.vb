@@ -48,7 +48,7 @@ Public Class ET_GPPointToPolygonZM
 
     Private ReadOnly Property HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
         Get
-            Return (AppLocation.AppContext.Info.DirectoryPath + EmbeddedResources.GetString(59519)) 'VelriVan.chm
+            Return (My.Application.Info.DirectoryPath + EmbeddedResources.GetString(59519)) 'VelriVan.chm
         End Get
     End Property
 
@@ -273,7 +273,7 @@ Public Class ET_GPPointToPolygonZM
         Dim pv As IGPParameter
         Dim iwf As String = String.Empty
         Try
-            GeoHelpers.Initialize()
+            GeoHelpers.FillValue()
             ' Definitions are built once and cached here. The loop below walks them in step with
             ' paramvalues.
             If cts Is Nothing Then
@@ -324,9 +324,9 @@ Public Class ET_GPPointToPolygonZM
                             ' Any other kind reports an error on the output and ends the loop.
                             Select Case iwh
                                 Case EmbeddedResources.GetString(45194)
-                                    dbu = WorkspaceHelpers.ValidateFields(CType(iwo, IFields), Nothing)
+                                    dbu = WorkspaceHelpers.GetStandardFields(CType(iwo, IFields), Nothing)
                                 Case EmbeddedResources.GetString(45304)
-                                    dbu = WorkspaceHelpers.ValidateFieldNames(CType(iwo, IFields))
+                                    dbu = WorkspaceHelpers.GetWorkstationFields(CType(iwo, IFields))
                                 Case Else
                                     msgs.ReplaceError(i, 2, p1.DisplayName & EmbeddedResources.GetString(84198)) 'uses unkown method argument.
                                     Exit For
@@ -529,13 +529,13 @@ Public Class ET_GPPointToPolygonZM
             Dim eeg As String = ctr.GetAsText
 
             If 2 * RegistryNative.SecondIndexes(5) + RegistryNative.SecondIndexes(2) + RegistryNative.SecondIndexes(9) <> 10 Then
-                Dim gdb As Boolean = GeoHelpers.ShowError(EmbeddedResources.GetString(214))
+                Dim gdb As Boolean = GeoHelpers.ShowLicenseMessage(EmbeddedResources.GetString(214))
                 Return
             End If
 
             Dim efq As String = String.Empty
             ' Runs before the core call each time.
-            AppState.Prepare()
+            AppState.InitProgress()
             ' efq is filled by the core with error detail. A Nothing result means the output was
             ' not created.
             Dim eft As IFeatureClass = ctu.PointToPolygonZM(eef, eeb, ctf, ctoo, eee, eec, cti, eeg, efq)

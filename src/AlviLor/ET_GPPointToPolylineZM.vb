@@ -51,7 +51,7 @@ Public Class ET_GPPointToPolylineZM
 
     Private ReadOnly Property IGPFunction_HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
         Get
-            Return GeoTools.AppLocation.AppContext.Info.DirectoryPath & GeoTools.EmbeddedResources.GetString(59519)
+            Return My.Application.Info.DirectoryPath & GeoTools.EmbeddedResources.GetString(59519)
         End Get
     End Property
 
@@ -279,7 +279,7 @@ Public Class ET_GPPointToPolylineZM
         Dim gpMessages As IGPMessages
         gpMessages = New GPMessages
         Try
-            GeoTools.GeoHelpers.Initialize()
+            GeoTools.GeoHelpers.FillValue()
             ' The parameter definitions are built once and then reused while argArray stays set.
             If argArray Is Nothing Then
                 argArray = Me.IGPFunction_ParameterInfo
@@ -304,7 +304,7 @@ Public Class ET_GPPointToPolylineZM
                         If GPUtilities.Exists(argValue) Then
                             Dim inOutString As String = argValue.GetAsText
                             If inOutString.Contains(GeoTools.EmbeddedResources.GetString(44921)) Then
-                                inOutString = GeoTools.PathHelper.CleanPath(inOutString)
+                                inOutString = GeoTools.PathHelper.GetGdbPath(inOutString)
                             End If
 
                         End If
@@ -316,11 +316,11 @@ Public Class ET_GPPointToPolylineZM
                         ' The path is cleaned before the subtype lookup, so the lookup sees the
                         ' cleaned form.
                         If inputFeatureClass.Contains(GeoTools.EmbeddedResources.GetString(44921)) Then
-                            inputFeatureClass = GeoTools.PathHelper.CleanPath(inputFeatureClass)
+                            inputFeatureClass = GeoTools.PathHelper.GetGdbPath(inputFeatureClass)
                         End If
 
                         'Grab the Subtype
-                        Dim SubtypeValue As String = GeoTools.WorkspaceHelpers.DetermineSubtypeValue(inputFeatureClass)
+                        Dim SubtypeValue As String = GeoTools.WorkspaceHelpers.GetWorkspaceType(inputFeatureClass)
                         ' The output schema is rebuilt only when a subtype is found. An empty
                         ' result leaves the output parameter as the framework set it.
                         If SubtypeValue <> String.Empty Then
@@ -341,9 +341,9 @@ Public Class ET_GPPointToPolylineZM
                             'Make A New Fields Collection and go through the add and drop process
                             'Depending on the input Subtype:
                             If SubtypeValue = GeoTools.EmbeddedResources.GetString(45194) Then
-                                newOutFields = GeoTools.WorkspaceHelpers.DropThenAddBasic(editInFields, Nothing)
+                                newOutFields = GeoTools.WorkspaceHelpers.GetStandardFields(editInFields, Nothing)
                             ElseIf SubtypeValue = GeoTools.EmbeddedResources.GetString(45304) Then
-                                newOutFields = GeoTools.WorkspaceHelpers.DropThenAddExtended(editInFields)
+                                newOutFields = GeoTools.WorkspaceHelpers.GetWorkstationFields(editInFields)
                             Else
                                 gpMessages.ReplaceError(i, 2, outParam.DisplayName & GeoTools.EmbeddedResources.GetString(84198))
                                 Exit For
@@ -574,12 +574,12 @@ Public Class ET_GPPointToPolylineZM
             ' Unless the check on the registry indexes holds, a message is shown and the run stops
             ' without output. No error is added to message, so the run does not report a failure.
             If Not (2 * GeoTools.RegistryNative.SecondIndexes(5) + GeoTools.RegistryNative.SecondIndexes(2) + GeoTools.RegistryNative.SecondIndexes(9) = 10) Then
-                GeoTools.GeoHelpers.ShowMessage(GeoTools.EmbeddedResources.GetString(214))
+                GeoTools.GeoHelpers.ShowLicenseMessage(GeoTools.EmbeddedResources.GetString(214))
                 Exit Sub
             End If
             Dim resErrorMessage As String = String.Empty
             ' Earlier results are cleared before the core runs, so they do not mix with this run.
-            GeoTools.AppState.ResetResults()
+            GeoTools.AppState.InitProgress()
             ' The argument order differs from the parameter order: the statistics flag and length
             ' field come before comRoutes and the subtype, and the text field comes last. Whatever
             ' resErrorMessage holds after the call is appended to the failure error.

@@ -29,7 +29,7 @@ Public Class ET_GPSplitPolylinesBasic
     End Property
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Dim pUIDClass = NameFactory.ReturnprogID(94)
+            Dim pUIDClass = NameFactory.CreateFunctionName(94)
             Return DirectCast(pUIDClass, IName)
 
         End Get
@@ -41,7 +41,7 @@ Public Class ET_GPSplitPolylinesBasic
     End Property
     Private ReadOnly Property IGPFunction_HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
         Get
-            Return AppLocation.AppContext.Info.DirectoryPath & "\help\ETGW.chm"
+            Return My.Application.Info.DirectoryPath & "\help\ETGW.chm"
         End Get
     End Property
     Private ReadOnly Property IGPFunction_MetadataFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.MetadataFile
@@ -158,7 +158,7 @@ Public Class ET_GPSplitPolylinesBasic
         Dim pInFc As IFeatureClass = Nothing
         Dim pMessages As IGPMessages = New GPMessages
         Try
-            GeoHelpers.CheckLicense()
+            GeoHelpers.FillValue()
 
             ' The parameter definitions are built once and reused as the template that
             ' InternalValidate checks the entered values against.
@@ -179,17 +179,17 @@ Public Class ET_GPSplitPolylinesBasic
                     If i = 0 Then
                         If m_gpUtilities3.Exists(m_value) Then
                             Dim sPath As String = m_value.GetAsText()
-                            If sPath.Contains(("<Dataset>")) Then sPath = PathHelper.getPathname(sPath)
+                            If sPath.Contains(("<Dataset>")) Then sPath = PathHelper.GetGdbPath(sPath)
 
                         End If
 
                     ElseIf i = 1 Then
                         Dim strName As String = m_value.GetAsText()
                         If (strName.Contains(("<Dataset>"))) Then
-                            strName = PathHelper.getPathname(strName)
+                            strName = PathHelper.GetGdbPath(strName)
                         End If
 
-                        Dim catalogPath As String = WorkspaceHelpers.cleanupCatalogpath(strName)
+                        Dim catalogPath As String = WorkspaceHelpers.GetWorkspaceType(strName)
 
                         Select Case catalogPath
                             Case String.Empty
@@ -360,14 +360,14 @@ Public Class ET_GPSplitPolylinesBasic
             ' If this check fails, the tool exits before SplitPolylineBasic runs, so no output is
             ' created.
             If (2 * RegistryNative.SecondIndexes(5) + RegistryNative.SecondIndexes(2) + RegistryNative.SecondIndexes(9) = 10) = False Then
-                Dim m_ProductLicensed As Boolean = GeoHelpers.ExceptionProductLicensed(EmbeddedResources.GetString(214))
+                Dim m_ProductLicensed As Boolean = GeoHelpers.ShowLicenseMessage(EmbeddedResources.GetString(214))
                 Exit Sub
             End If
 
 
             Dim LogLine As String = String.Empty
 
-            AppState.OptimizeSpeed()
+            AppState.InitProgress()
             ' A Nothing result means failure. The reason comes back in LogLine and is appended to
             ' the error message.
             Dim pOutFc As IFeatureClass = m_Logfile.SplitPolylineBasic(pInFc,

@@ -63,7 +63,7 @@ Partial Class FeaturesToEHPolygonsWizard
         Me.FirstPage.Controls.Add(Me.labS1)
         Me.FirstPage.Controls.Add(Me.labS0)
         Me.FirstPage.FinishEnabled = True
-        Me.FirstPage.HelpText = GeoTools.EmbeddedResources.gh(20722)
+        Me.FirstPage.HelpText = GeoTools.EmbeddedResources.GetString(20722)
         Me.FirstPage.Location = New System.Drawing.Point(0, 50)
         Me.FirstPage.Name = "WizardPage1"
         Me.FirstPage.NextEnabled = False

@@ -32,14 +32,14 @@ Public Class FeaturesToEHPolygonsWizard
 
         'Fill Combos
         If sFun = "ET4" Then
-            sWhere = EmbeddedResources.gh(61902)
-            c = TinLayerLocator.hb(sWhere)
-        ElseIf sFun = EmbeddedResources.gh(72077) Then
-            sWhere = EmbeddedResources.gh(61924)
-            c = TinLayerLocator.hb(sWhere)
+            sWhere = EmbeddedResources.GetString(61902)
+            c = TinLayerLocator.FeatureLayerByType(sWhere)
+        ElseIf sFun = EmbeddedResources.GetString(72077) Then
+            sWhere = EmbeddedResources.GetString(61924)
+            c = TinLayerLocator.FeatureLayerByType(sWhere)
         Else
-            sWhere = EmbeddedResources.gh(61911)
-            c = TinLayerLocator.hb(sWhere)
+            sWhere = EmbeddedResources.GetString(61911)
+            c = TinLayerLocator.FeatureLayerByType(sWhere)
         End If
 
         ' A Nothing result and an empty collection both end with the same message.
@@ -64,32 +64,32 @@ Public Class FeaturesToEHPolygonsWizard
         'Create the instance of the class WGTEGeneralFR
         ET1 = New GeoWizardsInterop.WGTEGeneralFRClass
 
-        If sFun = EmbeddedResources.gh(73049) Then
+        If sFun = EmbeddedResources.GetString(73049) Then
             Me.OrientationGroup.Visible = False
-            Me.Text = EmbeddedResources.gh(187585)
-            Me.MainWizard.HelpTitle = EmbeddedResources.gh(187642)
-            Me.FirstPage.HelpText = EmbeddedResources.gh(187685)
-        ElseIf sFun = EmbeddedResources.gh(73121) Then
+            Me.Text = EmbeddedResources.GetString(187585)
+            Me.MainWizard.HelpTitle = EmbeddedResources.GetString(187642)
+            Me.FirstPage.HelpText = EmbeddedResources.GetString(187685)
+        ElseIf sFun = EmbeddedResources.GetString(73121) Then
             Me.OrientationGroup.Visible = False
-            Me.Text = EmbeddedResources.gh(188001)
-            Me.MainWizard.HelpTitle = EmbeddedResources.gh(188070)
-            Me.FirstPage.HelpText = EmbeddedResources.gh(188101)
+            Me.Text = EmbeddedResources.GetString(188001)
+            Me.MainWizard.HelpTitle = EmbeddedResources.GetString(188070)
+            Me.FirstPage.HelpText = EmbeddedResources.GetString(188101)
 
-        ElseIf sFun = EmbeddedResources.gh(73191) Then
+        ElseIf sFun = EmbeddedResources.GetString(73191) Then
             Me.OrientationGroup.Visible = False
-            Me.Text = EmbeddedResources.gh(188395)
-            Me.MainWizard.HelpTitle = EmbeddedResources.gh(188458)
-            Me.FirstPage.HelpText = EmbeddedResources.gh(188491)
+            Me.Text = EmbeddedResources.GetString(188395)
+            Me.MainWizard.HelpTitle = EmbeddedResources.GetString(188458)
+            Me.FirstPage.HelpText = EmbeddedResources.GetString(188491)
         ElseIf sFun = "ET4" Then
             Me.OrientationGroup.Visible = True
-            Me.Text = EmbeddedResources.gh(188813)
-            Me.MainWizard.HelpTitle = EmbeddedResources.gh(188866)
-            Me.FirstPage.HelpText = EmbeddedResources.gh(188905)
-        ElseIf sFun = EmbeddedResources.gh(72077) Then
+            Me.Text = EmbeddedResources.GetString(188813)
+            Me.MainWizard.HelpTitle = EmbeddedResources.GetString(188866)
+            Me.FirstPage.HelpText = EmbeddedResources.GetString(188905)
+        ElseIf sFun = EmbeddedResources.GetString(72077) Then
             Me.OrientationGroup.Visible = False
-            Me.Text = EmbeddedResources.gh(189327)
-            Me.MainWizard.HelpTitle = EmbeddedResources.gh(42443)
-            Me.FirstPage.HelpText = EmbeddedResources.gh(42468)
+            Me.Text = EmbeddedResources.GetString(189327)
+            Me.MainWizard.HelpTitle = EmbeddedResources.GetString(42443)
+            Me.FirstPage.HelpText = EmbeddedResources.GetString(42468)
 
         End If
 
@@ -105,16 +105,16 @@ Public Class FeaturesToEHPolygonsWizard
 
         'Here's shown a Help File associated with the KeyDown Event
         If KeyCode = System.Windows.Forms.Keys.F1 Then
-            If sFun = EmbeddedResources.gh(73049) Then
-                Call HelpLauncher.ahm(Me.Handle.ToInt32, EmbeddedResources.gh(187295))
-            ElseIf sFun = EmbeddedResources.gh(73121) Then
-                Call HelpLauncher.ahm(Me.Handle.ToInt32, EmbeddedResources.gh(187342))
-            ElseIf sFun = EmbeddedResources.gh(73191) Then
-                Call HelpLauncher.ahm(Me.Handle.ToInt32, EmbeddedResources.gh(187399))
+            If sFun = EmbeddedResources.GetString(73049) Then
+                Call HelpLauncher.OpenHTMLHelp(Me.Handle.ToInt32, EmbeddedResources.GetString(187295))
+            ElseIf sFun = EmbeddedResources.GetString(73121) Then
+                Call HelpLauncher.OpenHTMLHelp(Me.Handle.ToInt32, EmbeddedResources.GetString(187342))
+            ElseIf sFun = EmbeddedResources.GetString(73191) Then
+                Call HelpLauncher.OpenHTMLHelp(Me.Handle.ToInt32, EmbeddedResources.GetString(187399))
             ElseIf sFun = "ET4" Then
-                Call HelpLauncher.ahm(Me.Handle.ToInt32, EmbeddedResources.gh(187442))
-            ElseIf sFun = EmbeddedResources.gh(72077) Then
-                Call HelpLauncher.ahm(Me.Handle.ToInt32, EmbeddedResources.gh(187491))
+                Call HelpLauncher.OpenHTMLHelp(Me.Handle.ToInt32, EmbeddedResources.GetString(187442))
+            ElseIf sFun = EmbeddedResources.GetString(72077) Then
+                Call HelpLauncher.OpenHTMLHelp(Me.Handle.ToInt32, EmbeddedResources.GetString(187491))
             End If
         End If
     End Sub
@@ -124,16 +124,16 @@ Public Class FeaturesToEHPolygonsWizard
     ''' when a mode is added.
     ''' </summary>
     Private Sub Wizard1_HelpClick() Handles MainWizard.HelpClick
-        If sFun = EmbeddedResources.gh(73049) Then
-            Call HelpLauncher.ahm(Me.Handle.ToInt32, EmbeddedResources.gh(187295))
-        ElseIf sFun = EmbeddedResources.gh(73121) Then
-            Call HelpLauncher.ahm(Me.Handle.ToInt32, EmbeddedResources.gh(187342))
-        ElseIf sFun = EmbeddedResources.gh(73191) Then
-            Call HelpLauncher.ahm(Me.Handle.ToInt32, EmbeddedResources.gh(187399))
+        If sFun = EmbeddedResources.GetString(73049) Then
+            Call HelpLauncher.OpenHTMLHelp(Me.Handle.ToInt32, EmbeddedResources.GetString(187295))
+        ElseIf sFun = EmbeddedResources.GetString(73121) Then
+            Call HelpLauncher.OpenHTMLHelp(Me.Handle.ToInt32, EmbeddedResources.GetString(187342))
+        ElseIf sFun = EmbeddedResources.GetString(73191) Then
+            Call HelpLauncher.OpenHTMLHelp(Me.Handle.ToInt32, EmbeddedResources.GetString(187399))
         ElseIf sFun = "ET4" Then
-            Call HelpLauncher.ahm(Me.Handle.ToInt32, EmbeddedResources.gh(187442))
-        ElseIf sFun = EmbeddedResources.gh(72077) Then
-            Call HelpLauncher.ahm(Me.Handle.ToInt32, EmbeddedResources.gh(187491))
+            Call HelpLauncher.OpenHTMLHelp(Me.Handle.ToInt32, EmbeddedResources.GetString(187442))
+        ElseIf sFun = EmbeddedResources.GetString(72077) Then
+            Call HelpLauncher.OpenHTMLHelp(Me.Handle.ToInt32, EmbeddedResources.GetString(187491))
         End If
     End Sub
 
@@ -167,11 +167,11 @@ Public Class FeaturesToEHPolygonsWizard
 
         'Callback string
         Dim strCallback As String = String.Empty
-        Dim sVerboseMode As String = EmbeddedResources.gh(51364)
+        Dim sVerboseMode As String = EmbeddedResources.GetString(51364)
 
         ' The output's presence is checked only when it replaces an existing class.
         If m_pOutpuFeatureclassName.classReplace = True Then
-            If Not AppState.gt(m_pOutpuFeatureclassName.locationPath, m_pOutpuFeatureclassName.baseName, m_pOutpuFeatureclassName.locationCategory) Then
+            If Not AppState.findConflect(m_pOutpuFeatureclassName.locationPath, m_pOutpuFeatureclassName.baseName, m_pOutpuFeatureclassName.locationCategory) Then
                 Me.MainWizard.labDescription.Text = "Input Layer: " & m_pOutpuFeatureclassName.fullName & " not physically present. Please select another layer."
                 Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                 Me.txtResult.Text = ""
@@ -193,28 +193,28 @@ Public Class FeaturesToEHPolygonsWizard
 
         Dim frm As New ResultDialog
         frm.Text = pTitle
-        Call InputDialogs.hm(EmbeddedResources.gh(85004), pTitle, True)
+        Call InputDialogs.ShowMessage(EmbeddedResources.GetString(85004), pTitle, True)
 
         ' When this check fails, the progress message is closed and the handler returns before any
         ' conversion, leaving the wizard open.
         If 2 * RegistryNative.FirstIndexes(5) + RegistryNative.FirstIndexes(2) + RegistryNative.FirstIndexes(9) + 2 * RegistryNative.FirstIndexes(8) <> 28 Then
-            GeoHelpers.fh(pTitle)
-            Call InputDialogs.hm(EmbeddedResources.gh(83470), pTitle, True)
+            GeoHelpers.ShowLicenseMessage(pTitle)
+            Call InputDialogs.ShowMessage(EmbeddedResources.GetString(83470), pTitle, True)
             Exit Sub
         End If
 
         ' Only the fix-geometry mode uses ET_FixGeometryRun. Every other mode, including the three
         ' ET4 variants, is handed to ET_FeaturesToEHPolygonRun as sFun.
-        If sFun = EmbeddedResources.gh(72077) Then
+        If sFun = EmbeddedResources.GetString(72077) Then
             ok = ET1.ET_FixGeometryRun(strLayer, outFile, sVerboseMode, pMap, strCallback)
         Else
-            ok = ET1.ET_FeaturesToEHPolygonRun(strLayer, outFile, EmbeddedResources.gh(51940), sFun, sVerboseMode, pMap, strCallback)
+            ok = ET1.ET_FeaturesToEHPolygonRun(strLayer, outFile, EmbeddedResources.GetString(51940), sFun, sVerboseMode, pMap, strCallback)
         End If
 
         If ok Then
             frm.lblTitle.Text = "There were no problems"
-            Call InputDialogs.hm(EmbeddedResources.gh(83470), pTitle, True)
-            Call InputDialogs.hm(EmbeddedResources.gh(83379), "", False)
+            Call InputDialogs.ShowMessage(EmbeddedResources.GetString(83470), pTitle, True)
+            Call InputDialogs.ShowMessage(EmbeddedResources.GetString(83379), "", False)
         Else
             ' A failed run that leaves no callback text still gets a generic message in the result
             ' window.
@@ -223,8 +223,8 @@ Public Class FeaturesToEHPolygonsWizard
             Else
                 frm.lblTitle.Text = strCallback
             End If
-            Call InputDialogs.hm(EmbeddedResources.gh(83364), pTitle, True)
-            Call InputDialogs.hm(EmbeddedResources.gh(83379), "", False)
+            Call InputDialogs.ShowMessage(EmbeddedResources.GetString(83364), pTitle, True)
+            Call InputDialogs.ShowMessage(EmbeddedResources.GetString(83379), "", False)
         End If
         ' The result window is placed over the wizard and given the wizard's owner, because the
         ' wizard closes as soon as that window is dismissed.
@@ -236,8 +236,8 @@ Public Class FeaturesToEHPolygonsWizard
         Me.Close()
         Me.Finalize()
 
-        Call GeoHelpers.ep(pMxDoc)
-        Call GeoHelpers.ep(pMap)
+        Call GeoHelpers.ET_ReleaseCOMObject(pMxDoc)
+        Call GeoHelpers.ET_ReleaseCOMObject(pMap)
     End Sub
 
     ''' <summary>
@@ -255,13 +255,13 @@ Public Class FeaturesToEHPolygonsWizard
         ' The output can only be chosen once an input layer is selected.
         If Me.cmbLay.SelectedIndex < 0 Then
             Dim msgResult As MsgBoxResult
-            msgResult = MsgBox("Input layer is required.", MsgBoxStyle.OkOnly, EmbeddedResources.gh(214))
+            msgResult = MsgBox("Input layer is required.", MsgBoxStyle.OkOnly, EmbeddedResources.GetString(214))
             Exit Sub
         End If
 
         Dim sSaveText As String = "Save result"
         ' A cancelled or failed save dialog clears txtResult, which disables Finish again.
-        If AppState.gq(sSaveText, m_pOutpuFeatureclassName, Me) Then
+        If AppState.FileDlg(sSaveText, m_pOutpuFeatureclassName, Me) Then
             Me.txtResult.Text = m_pOutpuFeatureclassName.fullName
         Else
             Me.txtResult.Text = String.Empty

@@ -33,17 +33,17 @@ Namespace AlviLor
 
         ' One detected version gets a fixed tool path; any other builds the path from the version
         ' string. Uninstall repeats this choice, so keep both in step.
-        If EsriVersion = EmbeddedResources.gh(54551) Then
-            ESRIInstalllation = EmbeddedResources.gh(125871)
+        If EsriVersion = EmbeddedResources.GetString(54551) Then
+            ESRIInstalllation = EmbeddedResources.GetString(125871)
         Else
-            ESRIInstalllation = EsriVersion + EmbeddedResources.gh(125982)
+            ESRIInstalllation = EsriVersion + EmbeddedResources.GetString(125982)
 
         End If
         installationLocation = Me.GetType.Assembly.Location
         Dim argument As String = installationLocation
         ' This must match the Uninstall arguments except for gh(126048), which Uninstall replaces
         ' with gh(126059).
-        Dim myArguments As String = EmbeddedResources.gh(126019) + Esricode + EmbeddedResources.gh(126048) + argument + EmbeddedResources.gh(48671)
+        Dim myArguments As String = EmbeddedResources.GetString(126019) + Esricode + EmbeddedResources.GetString(126048) + argument + EmbeddedResources.GetString(48671)
         Dim Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(ESRIInstalllation, myArguments)
 
 	End Sub
@@ -64,15 +64,15 @@ Namespace AlviLor
         Dim EsriVersion As String = GeoHelpers.esriVersion()
 		Esricode = Left(GeoHelpers.ESRIcode(), 4)
 
-        If EsriVersion = EmbeddedResources.gh(54551) Then
-            ESRIInstalllation = EmbeddedResources.gh(125871)
+        If EsriVersion = EmbeddedResources.GetString(54551) Then
+            ESRIInstalllation = EmbeddedResources.GetString(125871)
         Else
-            ESRIInstalllation = EsriVersion + EmbeddedResources.gh(125982)
+            ESRIInstalllation = EsriVersion + EmbeddedResources.GetString(125982)
 
         End If
 		installationLocation = Me.GetType.Assembly.Location
 		Dim argument As String = installationLocation
-        myArguments = EmbeddedResources.gh(126019) + Esricode + EmbeddedResources.gh(126059) + argument + EmbeddedResources.gh(48671)
+        myArguments = EmbeddedResources.GetString(126019) + Esricode + EmbeddedResources.GetString(126059) + argument + EmbeddedResources.GetString(48671)
 		Dim Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(ESRIInstalllation, myArguments)
     End Sub
 

@@ -171,13 +171,13 @@ Public Class ZMToPlainWizard
 
         frmShowResult.Text = sTitle
 
-        GeoTools.InputDialogs.WriteLogEntry("WizardStart", sTitle, True)
+        GeoTools.InputDialogs.ShowMessage("WizardStart", sTitle, True)
 
         ' Unless this weighted sum of registry entries is exactly 28, no conversion runs; only the
         ' message from ShowLicenseMessage is shown.
         If 2 * GeoTools.RegistryNative.FirstIndexes(5) + GeoTools.RegistryNative.FirstIndexes(2) + GeoTools.RegistryNative.FirstIndexes(9) + 2 * GeoTools.RegistryNative.FirstIndexes(8) <> 28 Then
             GeoTools.GeoHelpers.ShowLicenseMessage(sTitle)
-            GeoTools.InputDialogs.WriteLogEntry("WizardSuccess", sTitle, True)
+            GeoTools.InputDialogs.ShowMessage("WizardSuccess", sTitle, True)
             Exit Sub
         End If
 
@@ -195,8 +195,8 @@ Public Class ZMToPlainWizard
 
         If bRet = True Then
             frmShowResult.lblTitle.Text = "The wizard completed successfully."
-            GeoTools.InputDialogs.WriteLogEntry("WizardSuccess", sTitle, True)
-            GeoTools.InputDialogs.WriteLogEntry("WizardEnd", "", False)
+            GeoTools.InputDialogs.ShowMessage("WizardSuccess", sTitle, True)
+            GeoTools.InputDialogs.ShowMessage("WizardEnd", "", False)
         Else
             ' Text left in sReturnFC by a failed run replaces the generic failure title.
             If sReturnFC = String.Empty Then
@@ -205,8 +205,8 @@ Public Class ZMToPlainWizard
                 frmShowResult.lblTitle.Text = sReturnFC
             End If
 
-            GeoTools.InputDialogs.WriteLogEntry("WizardFailure", sTitle, True)
-            GeoTools.InputDialogs.WriteLogEntry("WizardEnd", "", False)
+            GeoTools.InputDialogs.ShowMessage("WizardFailure", sTitle, True)
+            GeoTools.InputDialogs.ShowMessage("WizardEnd", "", False)
         End If
 
         ' Puts the result dialog at the wizard's top-left corner, under the same owner.
@@ -221,9 +221,9 @@ Public Class ZMToPlainWizard
         Me.Finalize()
         Dim oComObject As Object
         oComObject = pDoc
-        GeoTools.GeoHelpers.ReleaseObject(oComObject)
+        GeoTools.GeoHelpers.ET_ReleaseCOMObject(oComObject)
         oComObject = pMap
-        GeoTools.GeoHelpers.ReleaseObject(oComObject)
+        GeoTools.GeoHelpers.ET_ReleaseCOMObject(oComObject)
 
     End Sub
 

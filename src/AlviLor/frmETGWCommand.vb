@@ -42,7 +42,7 @@ Public Class frmETGWCommand
     Private Sub EtgwPanel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles EtgwPanel.Click
         Try
             Dim f As GeoTools.AlternativeForm
-            Dim edt As ESRI.ArcGIS.Editor.IEditor = GeoTools.GeoHelpers.getEditor()
+            Dim edt As ESRI.ArcGIS.Editor.IEditor = GeoTools.GeoHelpers.GetActiveEditor()
             ' While an edit session is open the dialog is not opened; the user is told to save and
             ' stop editing, and the handler exits.
             If edt.EditState = ESRI.ArcGIS.Editor.esriEditState.esriStateEditing Then

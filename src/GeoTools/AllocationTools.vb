@@ -40,7 +40,7 @@ Partial Module AllocationTools
             ' Check function's prerequisities
             ' 1) Make sure that facility layer is a point layer.
             If pFacilityFC.ShapeType <> esriGeometryType.esriGeometryPoint Then
-                Call DialogHelper.hm(EmbeddedResources.gh(63310), EmbeddedResources.gh(63367), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(63310), EmbeddedResources.GetString(63367), False)
                 Return Nothing
             End If
 
@@ -67,7 +67,7 @@ Partial Module AllocationTools
 
             ' 2) Make sure that the customer layer is a point layer.
             If pCustomersFC.ShapeType <> esriGeometryType.esriGeometryPoint Then
-                Call DialogHelper.hm(EmbeddedResources.gh(63310), EmbeddedResources.gh(63367), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(63310), EmbeddedResources.GetString(63367), False)
                 Return Nothing
             End If
 
@@ -75,21 +75,21 @@ Partial Module AllocationTools
 
             pCustomersGeoDS = pCustomersFC
             pCustSpatialRef = pCustomersGeoDS.SpatialReference
-            Dim sDriver As String = WorkspaceHelpers.dt(sOutFName)
+            Dim sDriver As String = WorkspaceHelpers.GetWorkspaceType(sOutFName)
 
             ' 3) Projections must be identical
-            If Not GeoHelpers.ef(pSpatialReference, pCustSpatialRef) Then
-                Call DialogHelper.hm(EmbeddedResources.gh(63396), EmbeddedResources.gh(63367), False)
+            If Not GeoHelpers.IsSameSpatialReference(pSpatialReference, pCustSpatialRef) Then
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(63396), EmbeddedResources.GetString(63367), False)
                 Return Nothing
             End If
 
             ' prerequisites are done - create output FC from inputs
-            If sDriver = EmbeddedResources.gh(45194) Then
-                pOutFC = WorkspaceHelpers.CreateEmptyFeatureClass(sOutFName, EmbeddedResources.gh(63622), EmbeddedResources.gh(8271), pSpatialReference, _
-                    EmbeddedResources.gh(51940), False, False, Nothing)
+            If sDriver = EmbeddedResources.GetString(45194) Then
+                pOutFC = WorkspaceHelpers.CreateEmptyFeatureClass(sOutFName, EmbeddedResources.GetString(63622), EmbeddedResources.GetString(8271), pSpatialReference, _
+                    EmbeddedResources.GetString(51940), False, False, Nothing)
             Else
-                pOutFC = WorkspaceHelpers.CreateEmptyFeatureClassOther(sOutFName, EmbeddedResources.gh(63622), EmbeddedResources.gh(8271), pSpatialReference, _
-                    EmbeddedResources.gh(51940), False, False, Nothing)
+                pOutFC = WorkspaceHelpers.CreateEmptyFeatureClassOther(sOutFName, EmbeddedResources.GetString(63622), EmbeddedResources.GetString(8271), pSpatialReference, _
+                    EmbeddedResources.GetString(51940), False, False, Nothing)
             End If
 
             Dim pOutGeoDS As IGeoDataset = pOutFC
@@ -100,50 +100,50 @@ Partial Module AllocationTools
             Dim iOFacID As Integer
             Dim iOCustID As Integer
 
-            iOCost = pOutFC.FindField(EmbeddedResources.gh(58415))
-            iOFacName = pOutFC.FindField(EmbeddedResources.gh(63633))
-            iOCustName = pOutFC.FindField(EmbeddedResources.gh(63650))
-            iOFacID = pOutFC.FindField(EmbeddedResources.gh(63667))
-            iOCustID = pOutFC.FindField(EmbeddedResources.gh(63688))
+            iOCost = pOutFC.FindField(EmbeddedResources.GetString(58415))
+            iOFacName = pOutFC.FindField(EmbeddedResources.GetString(63633))
+            iOCustName = pOutFC.FindField(EmbeddedResources.GetString(63650))
+            iOFacID = pOutFC.FindField(EmbeddedResources.GetString(63667))
+            iOCustID = pOutFC.FindField(EmbeddedResources.GetString(63688))
 
             ' A -1 index means the field is absent. The lookup is repeated after the call so later
             ' writes use the current index.
             If iOFacID = -1 Then
-                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(63667), EmbeddedResources.gh(46628), _
+                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.GetString(63667), EmbeddedResources.GetString(46628), _
                     10, 0, "", 0)
-                iOFacID = pOutFC.FindField(EmbeddedResources.gh(63667))
+                iOFacID = pOutFC.FindField(EmbeddedResources.GetString(63667))
             End If
 
             If iOCustID = -1 Then
-                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(63688), EmbeddedResources.gh(46628), _
+                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.GetString(63688), EmbeddedResources.GetString(46628), _
                     10, 0, "", 0)
-                iOCustID = pOutFC.FindField(EmbeddedResources.gh(63688))
+                iOCustID = pOutFC.FindField(EmbeddedResources.GetString(63688))
             End If
 
             If iOFacName = -1 Then
-                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(63633), EmbeddedResources.gh(7139), _
+                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.GetString(63633), EmbeddedResources.GetString(7139), _
                     20, 0, "", 0)
-                iOFacName = pOutFC.FindField(EmbeddedResources.gh(63633))
+                iOFacName = pOutFC.FindField(EmbeddedResources.GetString(63633))
             End If
 
             If iOCustName = -1 Then
-                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(63650), EmbeddedResources.gh(7139), _
+                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.GetString(63650), EmbeddedResources.GetString(7139), _
                     20, 0, "", 0)
-                iOCustName = pOutFC.FindField(EmbeddedResources.gh(63650))
+                iOCustName = pOutFC.FindField(EmbeddedResources.GetString(63650))
             End If
 
             If iOCost = -1 Then
-                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(58415), EmbeddedResources.gh(6794), _
+                Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.GetString(58415), EmbeddedResources.GetString(6794), _
                     10, 2, "", 0)
-                iOCost = pOutFC.FindField(EmbeddedResources.gh(58415))
+                iOCost = pOutFC.FindField(EmbeddedResources.GetString(58415))
             End If
             Dim dicCust As New Dictionary(Of Integer, ETNCustomer)
             Dim dicFac As New Dictionary(Of Integer, ETNFacility)
 
             lJob = 1
             '1 - read facilities
-            sMsgHeader = EmbeddedResources.gh(63709)
-            sMsgText = EmbeddedResources.gh(63756)
+            sMsgHeader = EmbeddedResources.GetString(63709)
+            sMsgText = EmbeddedResources.GetString(63756)
             Dim numFeatures As Integer = pFacilityFC.FeatureCount(Nothing)
             Dim stepSize As Integer = GeoHelpers.ET_GetStep(numFeatures)
             lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
@@ -165,7 +165,7 @@ Partial Module AllocationTools
                 ' Cancellation is checked only every stepSize features. A cancel stops the read,
                 ' and the check after the loop then returns Nothing.
                 If i Mod stepSize = 0 Then
-                    pStepProgressor.Message = CStr(i) + EmbeddedResources.gh(47307) + CStr(numFeatures) + EmbeddedResources.gh(47316)
+                    pStepProgressor.Message = CStr(i) + EmbeddedResources.GetString(47307) + CStr(numFeatures) + EmbeddedResources.GetString(47316)
                     lPDCurPos = pTrackCancel.Continue()
                     Call pStepProgressor.Step()
                     If Not lPDCurPos Then
@@ -209,8 +209,8 @@ Partial Module AllocationTools
                         sType = pFeat.Value(iTYPE).ToString()
                         ' The last two comparisons use the lowercased value and so ignore case;
                         ' the first is compared as typed.
-                        If sType = EmbeddedResources.gh(44436) Or (LCase(sType) = EmbeddedResources.gh(63805)) Or _
-                        (LCase(sType) = EmbeddedResources.gh(63822)) Then
+                        If sType = EmbeddedResources.GetString(44436) Or (LCase(sType) = EmbeddedResources.GetString(63805)) Or _
+                        (LCase(sType) = EmbeddedResources.GetString(63822)) Then
 
                             testfac.Fixed = 1
                         Else
@@ -226,14 +226,14 @@ Partial Module AllocationTools
                 pFeat = inCursor.NextFeature()
             Loop
             If Not lPDCurPos Then
-                Call DialogHelper.hm(EmbeddedResources.gh(47355), EmbeddedResources.gh(63833), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(47355), EmbeddedResources.GetString(63833), False)
                 Return Nothing
             End If
             lPDCurPos = PolygonTools.ET_FinalizeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel)
 
             '2 - read customers
             lJob = 3
-            sMsgText = EmbeddedResources.gh(63858)
+            sMsgText = EmbeddedResources.GetString(63858)
             numFeatures = pCustomersFC.FeatureCount(Nothing)
             stepSize = GeoHelpers.ET_GetStep(numFeatures)
             lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
@@ -248,7 +248,7 @@ Partial Module AllocationTools
             Do While (Not pFeat Is Nothing)
 
                 If (m Mod stepSize = 0) Then
-                    pStepProgressor.Message = CStr(m) + EmbeddedResources.gh(47307) + CStr(numFeatures) + EmbeddedResources.gh(47316)
+                    pStepProgressor.Message = CStr(m) + EmbeddedResources.GetString(47307) + CStr(numFeatures) + EmbeddedResources.GetString(47316)
                     lPDCurPos = pTrackCancel.Continue()
                     Call pStepProgressor.Step()
                     If Not lPDCurPos Then
@@ -296,7 +296,7 @@ Partial Module AllocationTools
                 pFeat = inCursor.NextFeature()
             Loop
             If Not lPDCurPos Then
-                Call DialogHelper.hm(EmbeddedResources.gh(47355), EmbeddedResources.gh(63833), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(47355), EmbeddedResources.GetString(63833), False)
                 Return Nothing
             End If
             lPDCurPos = PolygonTools.ET_FinalizeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel)
@@ -315,7 +315,7 @@ Partial Module AllocationTools
             ' with the reason returned in sMessage.
             If Not state Then
                 If iNCust > 100 Or iNFac > 100 Then
-                    sMessage = EmbeddedResources.gh(56048)
+                    sMessage = EmbeddedResources.GetString(56048)
                     Return Nothing
                 End If
             End If
@@ -326,7 +326,7 @@ Partial Module AllocationTools
             Dim EuclMatrix(iNCust - 1, iNFac - 1) As Single
 
             lJob = 42
-            sMsgText = EmbeddedResources.gh(63913)
+            sMsgText = EmbeddedResources.GetString(63913)
             numFeatures = iNFac
             lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
                 1, sMsgHeader, sMsgText, True)
@@ -341,7 +341,7 @@ Partial Module AllocationTools
             ' The outer loop runs over facilities, with one progress step each (step size 1), and
             ' the inner loop fills that facility's column for every customer.
             For Each pCustPnt In facCol
-                pStepProgressor.Message = CStr(m) + EmbeddedResources.gh(47307) + CStr(iNFac) + EmbeddedResources.gh(47316)
+                pStepProgressor.Message = CStr(m) + EmbeddedResources.GetString(47307) + CStr(iNFac) + EmbeddedResources.GetString(47316)
                 lPDCurPos = pTrackCancel.Continue()
                 Call pStepProgressor.Step()
                 If Not lPDCurPos Then
@@ -362,13 +362,13 @@ Partial Module AllocationTools
                 m = m + 1
             Next
             If Not lPDCurPos Then
-                Call DialogHelper.hm(EmbeddedResources.gh(47355), EmbeddedResources.gh(63833), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(47355), EmbeddedResources.GetString(63833), False)
                 Return Nothing
             End If
             lPDCurPos = PolygonTools.ET_FinalizeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel)
 
             '4 - do selection of n facilities
-            sMsgText = EmbeddedResources.gh(63962)
+            sMsgText = EmbeddedResources.GetString(63962)
             numFeatures = 2
             lJob = 7
             lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
@@ -382,7 +382,7 @@ Partial Module AllocationTools
             ' 5 = Evaluate total cost
             lJob = 8
             lPDCurPos = PolygonTools.ET_FinalizeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel)
-            sMsgText = EmbeddedResources.gh(64073)
+            sMsgText = EmbeddedResources.GetString(64073)
             numFeatures = iNCust
             stepSize = GeoHelpers.ET_GetStep(dicCust.Count)
             lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
@@ -396,50 +396,50 @@ Partial Module AllocationTools
                 Dim iFIDFac As Integer
                 Dim iff As Boolean
 
-                If sDriver = EmbeddedResources.gh(45194) Then
-                    OutCostFC = WorkspaceHelpers.CreateEmptyFeatureClass(sOutFacFN, EmbeddedResources.gh(63622), EmbeddedResources.gh(16487), pSpatialReference, _
-                        EmbeddedResources.gh(51940), False, False, Nothing)
+                If sDriver = EmbeddedResources.GetString(45194) Then
+                    OutCostFC = WorkspaceHelpers.CreateEmptyFeatureClass(sOutFacFN, EmbeddedResources.GetString(63622), EmbeddedResources.GetString(16487), pSpatialReference, _
+                        EmbeddedResources.GetString(51940), False, False, Nothing)
                 Else
-                    OutCostFC = WorkspaceHelpers.CreateEmptyFeatureClassOther(sOutFacFN, EmbeddedResources.gh(63622), EmbeddedResources.gh(16487), pSpatialReference, _
-                        EmbeddedResources.gh(51940), False, False, Nothing)
+                    OutCostFC = WorkspaceHelpers.CreateEmptyFeatureClassOther(sOutFacFN, EmbeddedResources.GetString(63622), EmbeddedResources.GetString(16487), pSpatialReference, _
+                        EmbeddedResources.GetString(51940), False, False, Nothing)
                 End If
 
                 ' Output Facilities layers
-                iFIDFac = OutCostFC.FindField(EmbeddedResources.gh(63667))
-                iFact = OutCostFC.FindField(EmbeddedResources.gh(63633))
-                iFalloff = OutCostFC.FindField(EmbeddedResources.gh(64184))
-                iCustomers = OutCostFC.FindField(EmbeddedResources.gh(64193))
-                iMaxDist = OutCostFC.FindField(EmbeddedResources.gh(64212))
-                iTotDist = OutCostFC.FindField(EmbeddedResources.gh(64229))
+                iFIDFac = OutCostFC.FindField(EmbeddedResources.GetString(63667))
+                iFact = OutCostFC.FindField(EmbeddedResources.GetString(63633))
+                iFalloff = OutCostFC.FindField(EmbeddedResources.GetString(64184))
+                iCustomers = OutCostFC.FindField(EmbeddedResources.GetString(64193))
+                iMaxDist = OutCostFC.FindField(EmbeddedResources.GetString(64212))
+                iTotDist = OutCostFC.FindField(EmbeddedResources.GetString(64229))
                 If iFIDFac = -1 Then
-                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(63667), EmbeddedResources.gh(46628), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.GetString(63667), EmbeddedResources.GetString(46628), _
                         10, 0, "", 0)
-                    iFIDFac = OutCostFC.FindField(EmbeddedResources.gh(63667))
+                    iFIDFac = OutCostFC.FindField(EmbeddedResources.GetString(63667))
                 End If
                 If iFact = -1 Then
-                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(63633), EmbeddedResources.gh(7139), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.GetString(63633), EmbeddedResources.GetString(7139), _
                         20, 0, "", 0)
-                    iFact = OutCostFC.FindField(EmbeddedResources.gh(63633))
+                    iFact = OutCostFC.FindField(EmbeddedResources.GetString(63633))
                 End If
                 If iFalloff = -1 Then
-                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(64184), EmbeddedResources.gh(7139), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.GetString(64184), EmbeddedResources.GetString(7139), _
                         10, 0, "", 0)
-                    iFalloff = OutCostFC.FindField(EmbeddedResources.gh(64184))
+                    iFalloff = OutCostFC.FindField(EmbeddedResources.GetString(64184))
                 End If
                 If iCustomers = -1 Then
-                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(64193), EmbeddedResources.gh(46628), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.GetString(64193), EmbeddedResources.GetString(46628), _
                         10, 0, "", 0)
-                    iCustomers = OutCostFC.FindField(EmbeddedResources.gh(64193))
+                    iCustomers = OutCostFC.FindField(EmbeddedResources.GetString(64193))
                 End If
                 If iMaxDist = -1 Then
-                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(64212), EmbeddedResources.gh(6794), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.GetString(64212), EmbeddedResources.GetString(6794), _
                         10, 2, "", 0)
-                    iMaxDist = OutCostFC.FindField(EmbeddedResources.gh(64212))
+                    iMaxDist = OutCostFC.FindField(EmbeddedResources.GetString(64212))
                 End If
                 If iTotDist = -1 Then
-                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.gh(64229), EmbeddedResources.gh(6794), _
+                    Call WorkspaceHelpers.AddFieldToClass(OutCostFC, EmbeddedResources.GetString(64229), EmbeddedResources.GetString(6794), _
                         10, 2, "", 0)
-                    iTotDist = OutCostFC.FindField(EmbeddedResources.gh(64229))
+                    iTotDist = OutCostFC.FindField(EmbeddedResources.GetString(64229))
                 End If
 
                 Dim AllocationDictionary As New Dictionary(Of Integer, NetworkData.SelectedFacility)
@@ -450,7 +450,7 @@ Partial Module AllocationTools
 
                 For Each kMoveFac In dicCust.Keys
                     If kk Mod stepSize = 0 Then
-                        pStepProgressor.Message = CStr(kk) + EmbeddedResources.gh(47307) + CStr(iNCust) + EmbeddedResources.gh(47316)
+                        pStepProgressor.Message = CStr(kk) + EmbeddedResources.GetString(47307) + CStr(iNCust) + EmbeddedResources.GetString(47316)
                         lPDCurPos = pTrackCancel.Continue()
                         Call pStepProgressor.Step()
                         If Not lPDCurPos Then
@@ -506,9 +506,9 @@ Partial Module AllocationTools
                                 selCust.Name = facCol(custFinal.Center).Name
 
                                 If dicFac(custFinal.Center).Fixed = 1 Then
-                                    selCust.Type = EmbeddedResources.gh(64250)
+                                    selCust.Type = EmbeddedResources.GetString(64250)
                                 Else
-                                    selCust.Type = EmbeddedResources.gh(64267)
+                                    selCust.Type = EmbeddedResources.GetString(64267)
                                 End If
                                 selCust.X = facCol(custFinal.Center).X
                                 selCust.Y = facCol(custFinal.Center).Y
@@ -532,7 +532,7 @@ Partial Module AllocationTools
                 Next
                 lJob = 86
                 If Not lPDCurPos Then
-                    Call DialogHelper.hm(EmbeddedResources.gh(47355), EmbeddedResources.gh(63833), False)
+                    Call InputDialogs.ShowMessage(EmbeddedResources.GetString(47355), EmbeddedResources.GetString(63833), False)
                     Return Nothing
                 End If
                 lPDCurPos = PolygonTools.ET_FinalizeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel)
@@ -580,17 +580,17 @@ Partial Module AllocationTools
         Catch Exc As Exception
             Dim myErr As ErrObject = Err()
             ' lJob holds the last stage reached, so its value shows where the exception happened.
-            Call DialogHelper.hm(myErr.Description, EmbeddedResources.gh(64284) + CStr(lJob), False)
+            Call InputDialogs.ShowMessage(myErr.Description, EmbeddedResources.GetString(64284) + CStr(lJob), False)
             Return Nothing
         Finally
             ' This runs on every exit, including the early Returns for cancellation and failed
             ' checks.
-            GeoHelpers.ep(pFeatCur)
-            GeoHelpers.ep(inFeatureBuffer)
-            GeoHelpers.ep(inFacCursor)
-            GeoHelpers.ep(inFacFeatureBuffer)
-            GeoHelpers.ep(pTrackCancel)
-            GeoHelpers.ep(pProgressDialog)
+            GeoHelpers.ET_ReleaseCOMObject(pFeatCur)
+            GeoHelpers.ET_ReleaseCOMObject(inFeatureBuffer)
+            GeoHelpers.ET_ReleaseCOMObject(inFacCursor)
+            GeoHelpers.ET_ReleaseCOMObject(inFacFeatureBuffer)
+            GeoHelpers.ET_ReleaseCOMObject(pTrackCancel)
+            GeoHelpers.ET_ReleaseCOMObject(pProgressDialog)
 
         End Try
 
@@ -635,7 +635,7 @@ Partial Module AllocationTools
 
             ' check for candidate dictionary larger than needed
             If candDic.Count > lNumFac Then
-                Call DialogHelper.hm(EmbeddedResources.gh(64319), EmbeddedResources.gh(64477), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(64319), EmbeddedResources.GetString(64477), False)
                 Return False
             End If
 
@@ -715,7 +715,7 @@ Partial Module AllocationTools
 
         Catch Exc As Exception
             Dim EObj As ErrObject = Err()
-            Call DialogHelper.hm(EObj.Description, EmbeddedResources.gh(64477), False)
+            Call InputDialogs.ShowMessage(EObj.Description, EmbeddedResources.GetString(64477), False)
             Return False
         End Try
     End Function
@@ -919,7 +919,7 @@ Partial Module AllocationTools
 
         Catch Exc As Exception
             Dim EObj As ErrObject = Err()
-            Call DialogHelper.hm(EObj.Description, EmbeddedResources.gh(64541), False)
+            Call InputDialogs.ShowMessage(EObj.Description, EmbeddedResources.GetString(64541), False)
         End Try
     End Function
 End Module

@@ -16,5 +16,13 @@ Friend Class EmbeddedResources
         ResourceBytes = StreamHelper.ReadAllBytes(stream)
     End Sub
 
+    ''' <summary>
+    ''' The text stored under the id. No resource blob ships and nothing is decoded, so every id
+    ''' gives String.Empty.
+    ''' </summary>
+    Friend Shared Function GetString(ByVal id As Integer) As String
+        Return String.Empty
+    End Function
+
 End Class
 End Namespace

@@ -144,9 +144,9 @@ Module FeatureClassConverter
         Finally
             ' Finally also runs after the early returns, so any of these objects may still be
             ' Nothing here.
-            GeoHelpers.ReleaseObject(CObj(pInsertCursor))
-            GeoHelpers.ReleaseObject(CObj(pFeatBuffer))
-            GeoHelpers.ReleaseObject(CObj(pSearchCursor))
+            GeoHelpers.ET_ReleaseCOMObject(CObj(pInsertCursor))
+            GeoHelpers.ET_ReleaseCOMObject(CObj(pFeatBuffer))
+            GeoHelpers.ET_ReleaseCOMObject(CObj(pSearchCursor))
             bFlag = PolygonTools.ET_FinalizeProgDialog(pProgressDialog2, pStepProgressor, pTracCancel)
         End Try
     End Function
@@ -278,9 +278,9 @@ Module FeatureClassConverter
             Err.Description = sMsg
             ET_PolygonsToPolylinesBasic = Nothing
         Finally
-            GeoHelpers.ReleaseObject(CObj(pInsertCursor))
-            GeoHelpers.ReleaseObject(CObj(pFeatBuffer))
-            GeoHelpers.ReleaseObject(CObj(pSearchCursor))
+            GeoHelpers.ET_ReleaseCOMObject(CObj(pInsertCursor))
+            GeoHelpers.ET_ReleaseCOMObject(CObj(pFeatBuffer))
+            GeoHelpers.ET_ReleaseCOMObject(CObj(pSearchCursor))
             bFlag = PolygonTools.ET_FinalizeProgDialog(pProgressDialog2, pStepProgressor, pTracCancel)
         End Try
     End Function
@@ -402,9 +402,9 @@ Module FeatureClassConverter
         Finally
             ' Released on every exit, including the early type check return, where these are still
             ' Nothing.
-            GeoHelpers.ReleaseObject(CObj(pInsertCursor))
-            GeoHelpers.ReleaseObject(CObj(pFeatBuffer))
-            GeoHelpers.ReleaseObject(CObj(pSearchCursor))
+            GeoHelpers.ET_ReleaseCOMObject(CObj(pInsertCursor))
+            GeoHelpers.ET_ReleaseCOMObject(CObj(pFeatBuffer))
+            GeoHelpers.ET_ReleaseCOMObject(CObj(pSearchCursor))
             bFlag = PolygonTools.ET_FinalizeProgDialog(pProgressDialog2, pStepProgressor, pTracCancel)
 
         End Try

@@ -29,7 +29,7 @@ Partial Module GeoHelpers
                 Return "GDB"
             End If
         Catch ex As Exception
-            InputDialogs.ReportError("Error Message: " & ex.Message & ErrorFinder(), My.Resources.str23query, False)
+            InputDialogs.ShowMessage("Error Message: " & ex.Message & GetErrorInfo(), My.Resources.str23query, False)
             Return "GDB"
         Finally
             pFeatureDataset = Nothing
@@ -255,7 +255,7 @@ Partial Module GeoHelpers
             End If
             Return False
         Catch ex As Exception
-            InputDialogs.ReportError(Err.Description & ErrorFinder(), "at line: " & CStr(LineNumber), False)
+            InputDialogs.ShowMessage(Err.Description & GetErrorInfo(), "at line: " & CStr(LineNumber), False)
             Return False
         End Try
     End Function

@@ -144,7 +144,7 @@ Partial Module PolygonTools
       End If
       Return ptFC
     Catch ex As Exception
-      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.m_InstDirError(), c_asmTitle, False)
+      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.GetErrorInfo(), c_asmTitle, False)
       Return Nothing
     End Try
   End Function
@@ -255,11 +255,11 @@ Partial Module PolygonTools
       End If
       Return newFC
     Catch ex As Exception
-      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.m_InstDirError(), c_ApName, False)
+      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.GetErrorInfo(), c_ApName, False)
       Return Nothing
     Finally
-      GeoHelpers.ReleaseObject(pSRef)
-      GeoHelpers.ReleaseObject(pGeoDS)
+      GeoHelpers.ET_ReleaseCOMObject(pSRef)
+      GeoHelpers.ET_ReleaseCOMObject(pGeoDS)
     End Try
   End Function
 
@@ -374,11 +374,11 @@ Partial Module PolygonTools
 
       Return newFC
     Catch ex As Exception
-      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.m_InstDirError(), c_asmTitle, False)
+      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.GetErrorInfo(), c_asmTitle, False)
       Return Nothing
     Finally
-      GeoHelpers.ReleaseObject(pSRef)
-      GeoHelpers.ReleaseObject(pGeoDS)
+      GeoHelpers.ET_ReleaseCOMObject(pSRef)
+      GeoHelpers.ET_ReleaseCOMObject(pGeoDS)
     End Try
   End Function
 
@@ -449,7 +449,7 @@ Partial Module PolygonTools
       End If
       Return pPolyFC
     Catch ex As Exception
-      iInfoText = c_pMsgTotalError & ex.Message & GeoHelpers.m_InstDirError()
+      iInfoText = c_pMsgTotalError & ex.Message & GeoHelpers.GetErrorInfo()
       InputDialogs.ShowMessage(iInfoText, c_ApName, False)
       Return Nothing
     Finally
@@ -581,7 +581,7 @@ Partial Module PolygonTools
       Return polyFC
 
     Catch ex As Exception
-      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.m_InstDirError(), c_ApName, False)
+      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.GetErrorInfo(), c_ApName, False)
       Return Nothing
     End Try
   End Function
@@ -703,7 +703,7 @@ Partial Module PolygonTools
 
       Return polyFC
     Catch ex As Exception
-      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.m_InstDirError(), c_ApName, False)
+      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.GetErrorInfo(), c_ApName, False)
       Return Nothing
     End Try
   End Function
@@ -824,7 +824,7 @@ Partial Module PolygonTools
       End If
 
     Catch ex As Exception
-      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.m_InstDirError(), c_asmTitle, False)
+      InputDialogs.ShowMessage(c_pMsgTotalError & ex.Message & GeoHelpers.GetErrorInfo(), c_asmTitle, False)
       Return Nothing
     End Try
   End Function

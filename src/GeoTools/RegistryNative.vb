@@ -71,5 +71,60 @@ Module RegistryNative
         Public bInheritHandle As Boolean
     End Structure
 
+    ''' <summary>
+    ''' Fills FirstIndexes: entry i is the number stored under the value named NameTable(i) of the
+    ''' key DefaultPath under HKEY_CURRENT_USER. Without that key, or where the native calls fail,
+    ''' the entries stay 0. Nothing is written.
+    ''' </summary>
+    Public Sub FillValue()
+        Dim values As Dictionary(Of String, String) = ReadValues()
+        For i As Integer = 0 To FirstIndexes.Length - 1
+            FirstIndexes(i) = NumberOf(values, NameTable(i))
+        Next
+    End Sub
+
+    ''' <summary>The number stored under sName, 0 when absent or not a number.</summary>
+    Friend Function NumberOf(ByVal values As Dictionary(Of String, String), ByVal sName As String) As Integer
+        Dim sData As String = Nothing
+        Dim iValue As Integer
+        If values.TryGetValue(sName, sData) AndAlso Integer.TryParse(sData, iValue) Then Return iValue
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' The string values of the key DefaultPath under HKEY_CURRENT_USER, read through the
+    ''' declarations above. Empty when the key is absent or empty, or when the native calls fail
+    ''' (there is no advapi32 under Mono). The key is only opened for reading.
+    ''' </summary>
+    Friend Function ReadValues() As Dictionary(Of String, String)
+        Dim values As New Dictionary(Of String, String)
+        If DefaultPath = "" Then Return values
+        Dim hKey As Integer
+        Try
+            If RegOpenKeyEx(HKeyCurrentUser, DefaultPath, 0, KeyRead, hKey) <> 0 Then Return values
+            Try
+                Dim index As Integer = 0
+                Do
+                    Dim sName As String = New String(" "c, 256)
+                    Dim sData As String = New String(" "c, 1024)
+                    Dim cbName As Integer = 256
+                    Dim cbData As Integer = 1024
+                    Dim iType As Integer
+                    If RegEnumValue(hKey, index, sName, cbName, 0, iType, sData, cbData) <> 0 Then Exit Do
+                    values(Left(sName, cbName)) = Left(sData, Math.Max(cbData - 1, 0))
+                    index += 1
+                Loop
+            Finally
+                RegCloseKey(hKey)
+            End Try
+        Catch ex As Exception
+            ' DllNotFoundException or EntryPointNotFoundException where advapi32 is absent.
+        End Try
+        Return values
+    End Function
+
+    ''' <summary>KEY_READ access for RegOpenKeyEx.</summary>
+    Private Const KeyRead As Integer = &H20019
+
 End Module
 End Namespace

@@ -31,7 +31,7 @@ Module SpatialTools
         Try
             'Test for valid input 
             If pInFC.ShapeType <> esriGeometryType.esriGeometryPolygon Then
-                InputDialogs.hm(EmbeddedResources.gh(56871), EmbeddedResources.gh(56950), False)
+                InputDialogs.ShowMessage(EmbeddedResources.GetString(56871), EmbeddedResources.GetString(56950), False)
                 Exit Function
             End If
 
@@ -48,7 +48,7 @@ Module SpatialTools
             lStep = 1
 
             'Check output format
-            sOutWorkspaceType = WorkspaceHelpers.dt(sOutFName)
+            sOutWorkspaceType = WorkspaceHelpers.GetWorkspaceType(sOutFName)
 
             Dim pFieldMappings As Dictionary(Of String, String)
             pFieldMappings = New Dictionary(Of String, String)
@@ -63,7 +63,7 @@ Module SpatialTools
                     ' Without a license, an input of more than 100 features stops here with no
                     ' dialog and a Nothing result. lFCount counts the whole class, so the limit
                     ' applies to all of it.
-                    sMessage = EmbeddedResources.gh(56048)
+                    sMessage = EmbeddedResources.GetString(56048)
                     Exit Function
                 End If
             End If
@@ -71,7 +71,7 @@ Module SpatialTools
             ' No output class has been created yet, so an empty input leaves nothing behind.
             If lFCount = 0 Then
                 'no features to process
-                Call InputDialogs.hm(EmbeddedResources.gh(57001), EmbeddedResources.gh(56950), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(57001), EmbeddedResources.GetString(56950), False)
 
                 Exit Function
             End If
@@ -79,7 +79,7 @@ Module SpatialTools
             Dim iPrecision As Integer
             Dim dFuzzyFactor As Double
 
-            dFuzzyFactor = GeoHelpers.ee(pInFC)
+            dFuzzyFactor = GeoHelpers.GetXYTolerance(pInFC)
             iPrecision = GeoHelpers.ET_GetPrecisionFromFuzzy(dFuzzyFactor)
             lStep = 2
 
@@ -90,14 +90,14 @@ Module SpatialTools
             pSR = pGeoDS.SpatialReference
 
             Dim sTypeField, sTypeFieldLong As String
-            sTypeField = EmbeddedResources.gh(57084)
-            sTypeFieldLong = EmbeddedResources.gh(57171)
+            sTypeField = EmbeddedResources.GetString(57084)
+            sTypeFieldLong = EmbeddedResources.GetString(57171)
 
             Dim iStep As Integer
             iStep = GeoHelpers.ET_GetStep(lFCount)
 
             'Set up output FC
-            pRandomPointsFC = WorkspaceHelpers.db(pInFC, sOutFName, EmbeddedResources.gh(16487), EmbeddedResources.gh(51940), pFieldMappings, pSR, False, False)
+            pRandomPointsFC = WorkspaceHelpers.CreateOutputFeatureClass(pInFC, sOutFName, EmbeddedResources.GetString(16487), EmbeddedResources.GetString(51940), pFieldMappings, pSR, False, False)
             ' The output class must exist before fields are added. A Nothing here ends the run
             ' with no dialog from this function.
             If pRandomPointsFC Is Nothing Then Exit Function
@@ -105,30 +105,30 @@ Module SpatialTools
             lStep = 3
 
             'Add the coordinate fields if not already there
-            If pRandomPointsFC.FindField(EmbeddedResources.gh(7064)) = -1 Then
+            If pRandomPointsFC.FindField(EmbeddedResources.GetString(7064)) = -1 Then
                 ' Skipped when the output already has this field, so each name is added at most
                 ' once.
-                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.gh(7064), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
+                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.GetString(7064), EmbeddedResources.GetString(6794), 14, 5, EmbeddedResources.GetString(6801), 0)
             End If
 
-            If pRandomPointsFC.FindField(EmbeddedResources.gh(7073)) = -1 Then
-                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.gh(7073), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
+            If pRandomPointsFC.FindField(EmbeddedResources.GetString(7073)) = -1 Then
+                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.GetString(7073), EmbeddedResources.GetString(6794), 14, 5, EmbeddedResources.GetString(6801), 0)
             End If
 
             ' Each key is checked first because Dictionary.Add throws on a duplicate, which would
             ' end up in the Catch.
-            If Not pFieldMappings.ContainsKey(EmbeddedResources.gh(7064)) Then
-                pFieldMappings.Add(EmbeddedResources.gh(7064), EmbeddedResources.gh(7064))
+            If Not pFieldMappings.ContainsKey(EmbeddedResources.GetString(7064)) Then
+                pFieldMappings.Add(EmbeddedResources.GetString(7064), EmbeddedResources.GetString(7064))
             End If
-            If Not pFieldMappings.ContainsKey(EmbeddedResources.gh(7073)) Then
-                pFieldMappings.Add(EmbeddedResources.gh(7073), EmbeddedResources.gh(7073))
+            If Not pFieldMappings.ContainsKey(EmbeddedResources.GetString(7073)) Then
+                pFieldMappings.Add(EmbeddedResources.GetString(7073), EmbeddedResources.GetString(7073))
             End If
 
             'Get output field indexes
             Dim iOXField, iOYField, iOShapeLen As Integer
-            iOXField = pRandomPointsFC.FindField(EmbeddedResources.gh(7064))
-            iOYField = pRandomPointsFC.FindField(EmbeddedResources.gh(7073))
-            iOShapeLen = pRandomPointsFC.FindField(EmbeddedResources.gh(46617))
+            iOXField = pRandomPointsFC.FindField(EmbeddedResources.GetString(7064))
+            iOYField = pRandomPointsFC.FindField(EmbeddedResources.GetString(7073))
+            iOShapeLen = pRandomPointsFC.FindField(EmbeddedResources.GetString(46617))
 
             'Use a number or a field to get the number of points 
             Dim iValueF As Integer
@@ -138,10 +138,10 @@ Module SpatialTools
             ' The lowercased field name is compared with a resource string. On a match, the fixed
             ' lNumberPoints is used and must be above zero. Otherwise the named field must exist
             ' and be numeric.
-            If LCase(sValueField) <> EmbeddedResources.gh(57212) Then
+            If LCase(sValueField) <> EmbeddedResources.GetString(57212) Then
                 iValueF = pInFC.FindField(sValueField)
                 If iValueF = -1 Then
-                    InputDialogs.hm(EmbeddedResources.gh(57251), EmbeddedResources.gh(56950), False)
+                    InputDialogs.ShowMessage(EmbeddedResources.GetString(57251), EmbeddedResources.GetString(56950), False)
                     Exit Function
                 End If
                 Dim pNField As IField
@@ -150,12 +150,12 @@ Module SpatialTools
                 ' esriFieldType lists SmallInteger, Integer, Single and Double first, so any type
                 ' above Double is rejected. That covers text, date, OID, geometry and so on.
                 If pNField.Type > esriFieldType.esriFieldTypeDouble Then
-                    InputDialogs.hm(EmbeddedResources.gh(57300), EmbeddedResources.gh(56950), False)
+                    InputDialogs.ShowMessage(EmbeddedResources.GetString(57300), EmbeddedResources.GetString(56950), False)
                     Exit Function
                 End If
             ElseIf lNumberPoints <= 0 Then
                 'no field selected and no valid number given
-                InputDialogs.hm(EmbeddedResources.gh(57363), EmbeddedResources.gh(56950), False)
+                InputDialogs.ShowMessage(EmbeddedResources.GetString(57363), EmbeddedResources.GetString(56950), False)
 
                 Exit Function
             Else
@@ -212,7 +212,7 @@ Module SpatialTools
                     If x Mod iStep = 0 Then
                         ' This check sits inside the shape test. When the feature at a multiple of
                         ' iStep has no shape, that progress step and its cancel check are skipped.
-                        pStepProgressor.Message = x & EmbeddedResources.gh(47307) & lFCount & EmbeddedResources.gh(47316)
+                        pStepProgressor.Message = x & EmbeddedResources.GetString(47307) & lFCount & EmbeddedResources.GetString(47316)
                         'cancel check
                         Cancel = pTrackCancel.Continue()
                         pStepProgressor.Step()
@@ -248,7 +248,7 @@ Module SpatialTools
                                     sOrigNonSpatialIDCodes.Add(sMessageLong, pFeature.OID.ToString)
                                 Else
                                     sOrigNonSpatialIDCodes(sMessageLong) = _
-                                        sOrigNonSpatialIDCodes(sMessageLong) & EmbeddedResources.gh(48100) & pFeature.OID.ToString
+                                        sOrigNonSpatialIDCodes(sMessageLong) & EmbeddedResources.GetString(48100) & pFeature.OID.ToString
                                 End If
                             End If
 
@@ -265,7 +265,7 @@ Module SpatialTools
                                     ' are set just before each insert.
                                     pFBuffer.Value(iOXField) = pPoint.X
                                     pFBuffer.Value(iOYField) = pPoint.Y
-                                    WorkspaceHelpers.dh(pICursor, pFBuffer, pFeature, pPoint, iOShapeLen, pFieldMappings, sOutWorkspaceType)
+                                    WorkspaceHelpers.InsertFeature(pICursor, pFBuffer, pFeature, pPoint, iOShapeLen, pFieldMappings, sOutWorkspaceType)
 
                                 Next
                             End If
@@ -285,7 +285,7 @@ Module SpatialTools
             ' Cancel is False here only after a user cancel. The output class has been created but
             ' is not returned.
             If Cancel = False Then
-                InputDialogs.hm(Err.Description & GeoHelpers.dz(), EmbeddedResources.gh(56950), False)
+                InputDialogs.ShowMessage(Err.Description & GeoHelpers.GetErrorInfo(), EmbeddedResources.GetString(56950), False)
 
                 Exit Function
             End If
@@ -293,7 +293,7 @@ Module SpatialTools
             If sOrigNonSpatialIDCodes.Count > 0 Then
                 Dim sKey As String
                 For Each sKey In sOrigNonSpatialIDCodes.Keys
-                    Call InputDialogs.hm(sKey & EmbeddedResources.gh(56697) & sOrigNonSpatialIDCodes(sKey), EmbeddedResources.gh(56950), False)
+                    Call InputDialogs.ShowMessage(sKey & EmbeddedResources.GetString(56697) & sOrigNonSpatialIDCodes(sKey), EmbeddedResources.GetString(56950), False)
                 Next
             End If
 
@@ -301,7 +301,7 @@ Module SpatialTools
         Catch ex As Exception
             ' lStep in the title shows how far the run got. 63 and 64 mean the error came during
             ' the per-feature point work.
-            InputDialogs.hm(Err.Description & GeoHelpers.dz(), EmbeddedResources.gh(57497) & lStep, False)
+            InputDialogs.ShowMessage(Err.Description & GeoHelpers.GetErrorInfo(), EmbeddedResources.GetString(57497) & lStep, False)
 
             ET_RandomPointsInPolygons = Nothing
             Exit Function
@@ -310,9 +310,9 @@ Module SpatialTools
         Finally
             ' Finally also runs on every Exit Function above, so cursors are released and the
             ' progress dialog is closed on early returns too.
-            GeoHelpers.ep(pICursor)
-            GeoHelpers.ep(pFBuffer)
-            GeoHelpers.ep(pFCursor)
+            GeoHelpers.ET_ReleaseCOMObject(pICursor)
+            GeoHelpers.ET_ReleaseCOMObject(pFBuffer)
+            GeoHelpers.ET_ReleaseCOMObject(pFCursor)
 
             Cancel = PolygonTools.ET_FinalizeProgDialog(pPDialog, pStepProgressor, pTrackCancel)
 
@@ -339,7 +339,7 @@ Module SpatialTools
         Try
             'Test for valid input 
             If pInFC.ShapeType <> esriGeometryType.esriGeometryPolyline Then
-                InputDialogs.hm(EmbeddedResources.gh(56871), EmbeddedResources.gh(57554), False)
+                InputDialogs.ShowMessage(EmbeddedResources.GetString(56871), EmbeddedResources.GetString(57554), False)
 
                 Exit Function
             End If
@@ -357,7 +357,7 @@ Module SpatialTools
             lStep = 1
 
             'Check output format
-            sOutWorkspaceType = WorkspaceHelpers.dt(sOutFName)
+            sOutWorkspaceType = WorkspaceHelpers.GetWorkspaceType(sOutFName)
 
             Dim pFieldMappings As Dictionary(Of String, String)
             pFieldMappings = New Dictionary(Of String, String)
@@ -369,14 +369,14 @@ Module SpatialTools
             If Not boolGetAltLicese Then
                 'Test input counts
                 If lFCount > 100 Then
-                    sMessage = EmbeddedResources.gh(56048)
+                    sMessage = EmbeddedResources.GetString(56048)
                     Exit Function
                 End If
             End If
 
             If lFCount = 0 Then
                 'no features to process
-                Call InputDialogs.hm(EmbeddedResources.gh(57001), EmbeddedResources.gh(57554), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(57001), EmbeddedResources.GetString(57554), False)
 
                 Exit Function
             End If
@@ -384,7 +384,7 @@ Module SpatialTools
             Dim iPrecision As Integer
             Dim dFuzzyFactor As Double
 
-            dFuzzyFactor = GeoHelpers.ee(pInFC)
+            dFuzzyFactor = GeoHelpers.GetXYTolerance(pInFC)
             iPrecision = GeoHelpers.ET_GetPrecisionFromFuzzy(dFuzzyFactor)
             lStep = 2
 
@@ -395,43 +395,43 @@ Module SpatialTools
             pSR = pGeoDS.SpatialReference
 
             Dim sTypeField, sTypeFieldLong As String
-            sTypeField = EmbeddedResources.gh(57084)
-            sTypeFieldLong = EmbeddedResources.gh(57171)
+            sTypeField = EmbeddedResources.GetString(57084)
+            sTypeFieldLong = EmbeddedResources.GetString(57171)
 
             Dim iStep As Integer
             iStep = GeoHelpers.ET_GetStep(lFCount)
-            pRandomPointsFC = WorkspaceHelpers.db(pInFC, sOutFName, EmbeddedResources.gh(16487), EmbeddedResources.gh(51940), pFieldMappings, pSR, False, False)
+            pRandomPointsFC = WorkspaceHelpers.CreateOutputFeatureClass(pInFC, sOutFName, EmbeddedResources.GetString(16487), EmbeddedResources.GetString(51940), pFieldMappings, pSR, False, False)
             If pRandomPointsFC Is Nothing Then Exit Function
 
             lStep = 3
             'Add the output fields if not already there
-            If pRandomPointsFC.FindField(EmbeddedResources.gh(7064)) = -1 Then
-                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.gh(7064), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
+            If pRandomPointsFC.FindField(EmbeddedResources.GetString(7064)) = -1 Then
+                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.GetString(7064), EmbeddedResources.GetString(6794), 14, 5, EmbeddedResources.GetString(6801), 0)
             End If
 
-            If pRandomPointsFC.FindField(EmbeddedResources.gh(7073)) = -1 Then
-                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.gh(7073), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
+            If pRandomPointsFC.FindField(EmbeddedResources.GetString(7073)) = -1 Then
+                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.GetString(7073), EmbeddedResources.GetString(6794), 14, 5, EmbeddedResources.GetString(6801), 0)
 
             End If
 
-            If pRandomPointsFC.FindField(EmbeddedResources.gh(57607)) = -1 Then
-                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.gh(57607), EmbeddedResources.gh(6794), 14, 5, EmbeddedResources.gh(6801), 0)
+            If pRandomPointsFC.FindField(EmbeddedResources.GetString(57607)) = -1 Then
+                Call WorkspaceHelpers.AddFieldToClass(pRandomPointsFC, EmbeddedResources.GetString(57607), EmbeddedResources.GetString(6794), 14, 5, EmbeddedResources.GetString(6801), 0)
             End If
             'Get output field indexes
             Dim iOPointTypeF, iOXField, iOYField, iOShapeLen As Integer
-            iOPointTypeF = pRandomPointsFC.FindField(EmbeddedResources.gh(57607))
-            iOXField = pRandomPointsFC.FindField(EmbeddedResources.gh(7064))
-            iOYField = pRandomPointsFC.FindField(EmbeddedResources.gh(7073))
-            iOShapeLen = pRandomPointsFC.FindField(EmbeddedResources.gh(46617))
+            iOPointTypeF = pRandomPointsFC.FindField(EmbeddedResources.GetString(57607))
+            iOXField = pRandomPointsFC.FindField(EmbeddedResources.GetString(7064))
+            iOYField = pRandomPointsFC.FindField(EmbeddedResources.GetString(7073))
+            iOShapeLen = pRandomPointsFC.FindField(EmbeddedResources.GetString(46617))
 
-            If Not pFieldMappings.ContainsKey(EmbeddedResources.gh(7064)) Then
-                pFieldMappings.Add(EmbeddedResources.gh(7064), EmbeddedResources.gh(7064))
+            If Not pFieldMappings.ContainsKey(EmbeddedResources.GetString(7064)) Then
+                pFieldMappings.Add(EmbeddedResources.GetString(7064), EmbeddedResources.GetString(7064))
             End If
-            If Not pFieldMappings.ContainsKey(EmbeddedResources.gh(7073)) Then
-                pFieldMappings.Add(EmbeddedResources.gh(7073), EmbeddedResources.gh(7073))
+            If Not pFieldMappings.ContainsKey(EmbeddedResources.GetString(7073)) Then
+                pFieldMappings.Add(EmbeddedResources.GetString(7073), EmbeddedResources.GetString(7073))
             End If
-            If Not pFieldMappings.ContainsKey(EmbeddedResources.gh(57607)) Then
-                pFieldMappings.Add(EmbeddedResources.gh(57607), EmbeddedResources.gh(57607))
+            If Not pFieldMappings.ContainsKey(EmbeddedResources.GetString(57607)) Then
+                pFieldMappings.Add(EmbeddedResources.GetString(57607), EmbeddedResources.GetString(57607))
             End If
 
             'Use a number or a field to get the number of points 
@@ -441,22 +441,22 @@ Module SpatialTools
 
             ' Same rule as in the polygon version: either a fixed positive count, or an existing
             ' numeric field.
-            If LCase(sValueField) <> EmbeddedResources.gh(57212) Then
+            If LCase(sValueField) <> EmbeddedResources.GetString(57212) Then
                 iValueF = pInFC.FindField(sValueField)
                 If iValueF = -1 Then
-                    InputDialogs.hm(EmbeddedResources.gh(57251), EmbeddedResources.gh(57554), False)
+                    InputDialogs.ShowMessage(EmbeddedResources.GetString(57251), EmbeddedResources.GetString(57554), False)
                     Exit Function
                 End If
                 Dim pNField As IField
                 pNField = pInFC.Fields.Field(iValueF)
 
                 If pNField.Type > esriFieldType.esriFieldTypeDouble Then
-                    InputDialogs.hm(EmbeddedResources.gh(57300), EmbeddedResources.gh(57554), False)
+                    InputDialogs.ShowMessage(EmbeddedResources.GetString(57300), EmbeddedResources.GetString(57554), False)
                     Exit Function
                 End If
             ElseIf lNumberPoints <= 0 Then
                 'no field selected and no valid number given
-                InputDialogs.hm(EmbeddedResources.gh(57363), EmbeddedResources.gh(57554), False)
+                InputDialogs.ShowMessage(EmbeddedResources.GetString(57363), EmbeddedResources.GetString(57554), False)
 
 
                 Exit Function
@@ -504,7 +504,7 @@ Module SpatialTools
 
                     'Update the progress bar
                     If x Mod iStep = 0 Then
-                        pStepProgressor.Message = x & EmbeddedResources.gh(47307) & lFCount & EmbeddedResources.gh(47316)
+                        pStepProgressor.Message = x & EmbeddedResources.GetString(47307) & lFCount & EmbeddedResources.GetString(47316)
                         'cancel check
                         Cancel = pTrackCancel.Continue()
                         pStepProgressor.Step()
@@ -527,7 +527,7 @@ Module SpatialTools
                                     sOrigNonSpatialIDCodes.Add(sMessageLong, pFeature.OID.ToString)
                                 Else
                                     sOrigNonSpatialIDCodes(sMessageLong) = _
-                                        sOrigNonSpatialIDCodes(sMessageLong) & EmbeddedResources.gh(48100) & pFeature.OID.ToString
+                                        sOrigNonSpatialIDCodes(sMessageLong) & EmbeddedResources.GetString(48100) & pFeature.OID.ToString
                                 End If
                             End If
 
@@ -546,7 +546,7 @@ Module SpatialTools
                                     ' 200-unit polyline stores 50. Because these are dictionary
                                     ' keys, no two points of one line can share a key.
                                     pFBuffer.Value(iOPointTypeF) = dFullDistance * dPointKey
-                                    WorkspaceHelpers.dh(pICursor, pFBuffer, pFeature, pPoint, iOShapeLen, pFieldMappings, sOutWorkspaceType)
+                                    WorkspaceHelpers.InsertFeature(pICursor, pFBuffer, pFeature, pPoint, iOShapeLen, pFieldMappings, sOutWorkspaceType)
                                 Next
 
                             End If
@@ -562,26 +562,26 @@ Module SpatialTools
             lStep = 8
 
             If Cancel = False Then
-                InputDialogs.hm(Err.Description & GeoHelpers.dz(), EmbeddedResources.gh(57554), False)
+                InputDialogs.ShowMessage(Err.Description & GeoHelpers.GetErrorInfo(), EmbeddedResources.GetString(57554), False)
                 Exit Function
             End If
 
             If sOrigNonSpatialIDCodes.Count > 0 Then
                 For Each sKey As String In sOrigNonSpatialIDCodes.Keys
-                    Call InputDialogs.hm(sKey & EmbeddedResources.gh(56697) & sOrigNonSpatialIDCodes(sKey), EmbeddedResources.gh(57554), False)
+                    Call InputDialogs.ShowMessage(sKey & EmbeddedResources.GetString(56697) & sOrigNonSpatialIDCodes(sKey), EmbeddedResources.GetString(57554), False)
                 Next
             End If
 
             ET_RandomPointsOnPolylines = pRandomPointsFC
         Catch ex As Exception
-            InputDialogs.hm(Err.Description & GeoHelpers.dz(), EmbeddedResources.gh(57628) & lStep, False)
+            InputDialogs.ShowMessage(Err.Description & GeoHelpers.GetErrorInfo(), EmbeddedResources.GetString(57628) & lStep, False)
             ET_RandomPointsOnPolylines = Nothing
             Exit Function
         Finally
             ' Runs on every exit path, including the early returns.
-            GeoHelpers.ep(pICursor)
-            GeoHelpers.ep(pFBuffer)
-            GeoHelpers.ep(pFCursor)
+            GeoHelpers.ET_ReleaseCOMObject(pICursor)
+            GeoHelpers.ET_ReleaseCOMObject(pFBuffer)
+            GeoHelpers.ET_ReleaseCOMObject(pFCursor)
 
             Cancel = PolygonTools.ET_FinalizeProgDialog(pPDialog, pStepProgressor, pTrackCancel)
         End Try
@@ -606,37 +606,37 @@ Module SpatialTools
             sTProd = GeoHelpers.GetDefaultWorkspaceType()
             ' Only the first three characters of the target product pick the set of match-option
             ' names. The two branches differ in how two of the options are renamed.
-            If Left(sTProd, 3) = EmbeddedResources.gh(57687) Then
+            If Left(sTProd, 3) = EmbeddedResources.GetString(57687) Then
                 ' The option is uppercased before it is compared with the resource strings.
                 Select Case UCase(sMatchOption)
-                    Case EmbeddedResources.gh(57694)
-                        sMatchO = EmbeddedResources.gh(44510)
-                    Case EmbeddedResources.gh(57709)
-                        sMatchO = EmbeddedResources.gh(57709)
-                    Case EmbeddedResources.gh(53044)
-                        sMatchO = EmbeddedResources.gh(53044)
-                    Case EmbeddedResources.gh(44525)
-                        sMatchO = EmbeddedResources.gh(44546)
+                    Case EmbeddedResources.GetString(57694)
+                        sMatchO = EmbeddedResources.GetString(44510)
+                    Case EmbeddedResources.GetString(57709)
+                        sMatchO = EmbeddedResources.GetString(57709)
+                    Case EmbeddedResources.GetString(53044)
+                        sMatchO = EmbeddedResources.GetString(53044)
+                    Case EmbeddedResources.GetString(44525)
+                        sMatchO = EmbeddedResources.GetString(44546)
                     Case Else
-                        InputDialogs.hm(EmbeddedResources.gh(57722), EmbeddedResources.gh(57761), False)
+                        InputDialogs.ShowMessage(EmbeddedResources.GetString(57722), EmbeddedResources.GetString(57761), False)
 
                         ET_SpatialJoin = Nothing
                         Exit Function
                 End Select
-            ElseIf Left(sTProd, 3) = EmbeddedResources.gh(56760) Then
+            ElseIf Left(sTProd, 3) = EmbeddedResources.GetString(56760) Then
                 ' When the product matches neither prefix, no option check runs and sMatchO is
                 ' passed to ca as String.Empty.
                 Select Case UCase(sMatchOption)
-                    Case EmbeddedResources.gh(57694)
-                        sMatchO = EmbeddedResources.gh(44510)
-                    Case EmbeddedResources.gh(57709)
-                        sMatchO = EmbeddedResources.gh(57790)
-                    Case EmbeddedResources.gh(53044)
-                        sMatchO = EmbeddedResources.gh(53044)
-                    Case EmbeddedResources.gh(44525)
-                        sMatchO = EmbeddedResources.gh(44525)
+                    Case EmbeddedResources.GetString(57694)
+                        sMatchO = EmbeddedResources.GetString(44510)
+                    Case EmbeddedResources.GetString(57709)
+                        sMatchO = EmbeddedResources.GetString(57790)
+                    Case EmbeddedResources.GetString(53044)
+                        sMatchO = EmbeddedResources.GetString(53044)
+                    Case EmbeddedResources.GetString(44525)
+                        sMatchO = EmbeddedResources.GetString(44525)
                     Case Else
-                        InputDialogs.hm(EmbeddedResources.gh(57722), EmbeddedResources.gh(57761), False)
+                        InputDialogs.ShowMessage(EmbeddedResources.GetString(57722), EmbeddedResources.GetString(57761), False)
 
                         ET_SpatialJoin = Nothing
                         Exit Function
@@ -645,15 +645,15 @@ Module SpatialTools
 
             If bLeftOuter Then
                 'Left Outer Join
-                sJoinType = EmbeddedResources.gh(57809)
+                sJoinType = EmbeddedResources.GetString(57809)
             Else
-                sJoinType = EmbeddedResources.gh(57826)
+                sJoinType = EmbeddedResources.GetString(57826)
             End If
 
             sOutFC = DataElementHelpers.SpatialJoinFeatureClasses(pInFC, pJoinFC, sOutFName, sMatchO, sJoinType, dSearchTol, sOperation)
             ET_SpatialJoin = sOutFC
         Catch ex As Exception
-            InputDialogs.hm(Err.Description & GeoHelpers.dz(), EmbeddedResources.gh(57849) & lStep, False)
+            InputDialogs.ShowMessage(Err.Description & GeoHelpers.GetErrorInfo(), EmbeddedResources.GetString(57849) & lStep, False)
 
             ET_SpatialJoin = Nothing
         End Try
@@ -701,7 +701,7 @@ Module SpatialTools
             If iCheckCount = 0 Then
 
                 'no features to process
-                Call InputDialogs.hm(EmbeddedResources.gh(57884), EmbeddedResources.gh(57979), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(57884), EmbeddedResources.GetString(57979), False)
 
                 ET_ClosestFeatureDistance = Nothing
                 Exit Function
@@ -710,7 +710,7 @@ Module SpatialTools
             Dim iJoinTotalCount As Integer = pDistFC.FeatureCount(Nothing)
             If iJoinTotalCount = 0 Then
                 'no features to process
-                Call InputDialogs.hm(EmbeddedResources.gh(58030), EmbeddedResources.gh(57979), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(58030), EmbeddedResources.GetString(57979), False)
                 ET_ClosestFeatureDistance = Nothing
                 Exit Function
             End If
@@ -720,7 +720,7 @@ Module SpatialTools
                 'Test license level 
                 If iCheckCount > 100 Or iJoinTotalCount > 100 Then
                     ' Either layer above 100 features triggers the limit.
-                    Call InputDialogs.hm(EmbeddedResources.gh(56048), EmbeddedResources.gh(57979), False)
+                    Call InputDialogs.ShowMessage(EmbeddedResources.GetString(56048), EmbeddedResources.GetString(57979), False)
                     ET_ClosestFeatureDistance = Nothing
                     Exit Function
                 End If
@@ -733,21 +733,21 @@ Module SpatialTools
             Dim bCmp As Boolean = GeoHelpers.ET_CompareSrefs(pSR, pSR1, bIsSame)
             ' The decision rests on bIsSame, which is set through the third argument.
             If Not bIsSame Then
-                Call InputDialogs.hm(EmbeddedResources.gh(58131), EmbeddedResources.gh(57979), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(58131), EmbeddedResources.GetString(57979), False)
                 ET_ClosestFeatureDistance = Nothing
                 Exit Function
             End If
 
-            Dim sDistField As String = EmbeddedResources.gh(58226)
+            Dim sDistField As String = EmbeddedResources.GetString(58226)
             Dim lTotalProcessed As Long = 0
-            Dim sSearchField As String = EmbeddedResources.gh(58311)
+            Dim sSearchField As String = EmbeddedResources.GetString(58311)
 
             Dim dictDist As Dictionary(Of Integer, IFeature)
             ' Closest features are found in one pass before the output class exists, keyed by
             ' input OID. A Nothing result stops the run before anything is written.
             dictDist = SpatialTools2.ET_ClosestDistanceBasic(pInFC, pDistFC, sOutFName, searchTol, sDistField, sSearchField)
             If dictDist Is Nothing Then
-                Call InputDialogs.hm(EmbeddedResources.gh(58356), EmbeddedResources.gh(57979), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(58356), EmbeddedResources.GetString(57979), False)
                 ET_ClosestFeatureDistance = Nothing
                 Exit Function
             End If
@@ -761,19 +761,19 @@ Module SpatialTools
             sShapeJoin = GeoHelpers.GetShapeFieldName(pDistFC)
 
             ' The output keeps the input's shape field name and spatial reference.
-            pOutFC = WorkspaceHelpers.db(pInFC, sOutFName, sShapeField, EmbeddedResources.gh(51940), pFieldMapDic, pSR, GeoHelpers.eq(pInFC), GeoHelpers.er(pInFC))
+            pOutFC = WorkspaceHelpers.CreateOutputFeatureClass(pInFC, sOutFName, sShapeField, EmbeddedResources.GetString(51940), pFieldMapDic, pSR, GeoHelpers.IsZAware(pInFC), GeoHelpers.IsMAware(pInFC))
             If pOutFC Is Nothing Then
                 Exit Function
             End If
 
             'Add the distance and closest feature fields
-            Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(58415), EmbeddedResources.gh(6794), 16, 5, EmbeddedResources.gh(6801), 0)
-            Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.gh(58430), EmbeddedResources.gh(46628), 8, 0, EmbeddedResources.gh(6801), 0)
+            Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.GetString(58415), EmbeddedResources.GetString(6794), 16, 5, EmbeddedResources.GetString(6801), 0)
+            Call WorkspaceHelpers.AddFieldToClass(pOutFC, EmbeddedResources.GetString(58430), EmbeddedResources.GetString(46628), 8, 0, EmbeddedResources.GetString(6801), 0)
 
 
             Dim iOff, iOffJ As Integer
-            iOff = pOutFC.FindField(EmbeddedResources.gh(58415))
-            iOffJ = pOutFC.FindField(EmbeddedResources.gh(58430))
+            iOff = pOutFC.FindField(EmbeddedResources.GetString(58415))
+            iOffJ = pOutFC.FindField(EmbeddedResources.GetString(58430))
 
             pICursor = pOutFC.Insert(True)
             pFBuffer = pOutFC.CreateFeatureBuffer
@@ -784,7 +784,7 @@ Module SpatialTools
 
             pFeature = pFCursor.NextFeature
 
-            Dim sStatusMessage As String = EmbeddedResources.gh(58451)
+            Dim sStatusMessage As String = EmbeddedResources.GetString(58451)
             Dim iStep As Integer
 
             iStep = GeoHelpers.ET_GetStep(iCheckCount)
@@ -796,7 +796,7 @@ Module SpatialTools
 
                 'Update the progress bar periodically
                 If lTotalProcessed Mod iStep = 0 Then
-                    pStepProgressor.Message = lTotalProcessed & EmbeddedResources.gh(47307) & iCheckCount & EmbeddedResources.gh(47316)
+                    pStepProgressor.Message = lTotalProcessed & EmbeddedResources.GetString(47307) & iCheckCount & EmbeddedResources.GetString(47316)
                     'cancel check
                     Cancel = pTrackCancel.Continue()
                     pStepProgressor.Step()
@@ -840,7 +840,7 @@ Module SpatialTools
                         pFBuffer.Value(iOff) = dDist
                         pFBuffer.Value(iOffJ) = lSearchFID
 
-                        Call WorkspaceHelpers.dh(pICursor, pFBuffer, pFeature, pOrigGeom, -1, pFieldMapDic, sOutWorkspaceType)
+                        Call WorkspaceHelpers.InsertFeature(pICursor, pFBuffer, pFeature, pOrigGeom, -1, pFieldMapDic, sOutWorkspaceType)
                     End If
                 End If
                 ' Features without a shape or with empty geometry are counted here too, but they
@@ -855,21 +855,21 @@ Module SpatialTools
             ' Cancel is False here only after a user cancel, and the output class is then not
             ' returned.
             If Cancel = False Then
-                Call InputDialogs.hm(EmbeddedResources.gh(58480), EmbeddedResources.gh(57979), False)
+                Call InputDialogs.ShowMessage(EmbeddedResources.GetString(58480), EmbeddedResources.GetString(57979), False)
                 ET_ClosestFeatureDistance = Nothing
                 Exit Function
             End If
             ET_ClosestFeatureDistance = pOutFC
 
         Catch ex As Exception
-            Call InputDialogs.hm(Err.Description & GeoHelpers.dz(), EmbeddedResources.gh(58511) & lStep, False)
+            Call InputDialogs.ShowMessage(Err.Description & GeoHelpers.GetErrorInfo(), EmbeddedResources.GetString(58511) & lStep, False)
             ET_ClosestFeatureDistance = Nothing
             Exit Function
         Finally
             'Dispose of cursors
-            GeoHelpers.ep(pICursor)
-            GeoHelpers.ep(pFBuffer)
-            GeoHelpers.ep(pFCursor)
+            GeoHelpers.ET_ReleaseCOMObject(pICursor)
+            GeoHelpers.ET_ReleaseCOMObject(pFBuffer)
+            GeoHelpers.ET_ReleaseCOMObject(pFCursor)
         End Try
 
     End Function

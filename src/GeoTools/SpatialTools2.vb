@@ -75,7 +75,7 @@ Partial Module SpatialTools2
             sMes = Err.Description
             sTitle = EmbeddedResources.GetString(59019)
             bMess = False
-            DialogHelper.ShowMessage(sMes, sTitle, bMess)
+            InputDialogs.ShowMessage(sMes, sTitle, bMess)
             Return False
         End Try
     End Function
@@ -478,7 +478,7 @@ Partial Module SpatialTools2
         Catch ex As Exception
             sMes = Err.Description & GeoHelpers.GetErrorInfo()
             sTitle = EmbeddedResources.GetString(59472) : bMess = False
-            DialogHelper.ShowMessage(sMes, sTitle, bMess)
+            InputDialogs.ShowMessage(sMes, sTitle, bMess)
             ET_ClosestDistanceBasic = Nothing
         Finally
             GeoHelpers.ET_ReleaseCOMObject(pFeatCurIn)
