@@ -45,5 +45,49 @@ Module AppState
         pDocument.FocusMap.ClearSelection()
     End Sub
 
+    ''' <summary>
+    ''' Asks for the output feature class (a shapefile in a folder) in a save dialog titled sTitle,
+    ''' owned by owner, and fills info. Choosing an existing shapefile (the dialog asks first)
+    ''' sets classExists and classReplace. False when cancelled.
+    ''' </summary>
+    Public Function FileDlg(ByVal sTitle As String, ByRef info As ClassInfo, ByVal owner As Form) As Boolean
+        Using dialog As New SaveFileDialog()
+            dialog.Title = sTitle
+            dialog.Filter = "Shapefile (*.shp)|*.shp"
+            dialog.OverwritePrompt = True
+            If dialog.ShowDialog(owner) <> DialogResult.OK Then Return False
+            info.fullName = dialog.FileName
+            info.baseName = IO.Path.GetFileNameWithoutExtension(dialog.FileName)
+            info.className = info.baseName
+            info.locationPath = IO.Path.GetDirectoryName(dialog.FileName)
+            info.locationCategory = "Folder"
+            info.locationWritable = (New IO.DirectoryInfo(info.locationPath).Attributes And IO.FileAttributes.ReadOnly) = 0
+            info.classExists = IO.File.Exists(dialog.FileName)
+            info.classReplace = info.classExists
+            info.classValid = info.baseName <> "" AndAlso info.locationWritable
+            Return True
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Deletes the existing output sBaseName in the folder sLocationPath, which the user chose to
+    ''' replace. True when the output can now be written, False when the folder cannot be opened
+    ''' or the output is still there. sCategory is always a folder of shapefiles here.
+    ''' </summary>
+    Public Function findConflect(ByVal sLocationPath As String, ByVal sBaseName As String, ByVal sCategory As String) As Boolean
+        Try
+            Dim pWorkspace As ESRI.ArcGIS.Geodatabase.IWorkspace = New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(sLocationPath, 0)
+            Dim pNames As ESRI.ArcGIS.Geodatabase.IWorkspace2 = CType(pWorkspace, ESRI.ArcGIS.Geodatabase.IWorkspace2)
+            Dim featureClassType = ESRI.ArcGIS.Geodatabase.esriDatasetType.esriDTFeatureClass
+            If pNames.NameExists(featureClassType, sBaseName) Then
+                Dim pClass = CType(pWorkspace, ESRI.ArcGIS.Geodatabase.IFeatureWorkspace).OpenFeatureClass(sBaseName)
+                CType(pClass, ESRI.ArcGIS.Geodatabase.IDataset).Delete()
+            End If
+            Return Not pNames.NameExists(featureClassType, sBaseName)
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
 End Module
 End Namespace

@@ -47,5 +47,43 @@ Module TinLayerLocator
         End Try
     End Function
 
+    ''' <summary>
+    ''' The names of the focus map's feature layers whose geometry matches sFilter: a filter that
+    ''' names a geometry word (Multipoint, Polygon, Polyline, Point; "Point" does not match
+    ''' "Multipoint") takes that type, an empty or other filter takes every feature layer. Nothing
+    ''' when the map cannot be read.
+    ''' </summary>
+    Public Function FeatureLayerByType(ByVal sFilter As String) As Collection
+        Dim geometryType As ESRI.ArcGIS.Geometry.esriGeometryType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryAny
+        Dim sWords As String() = {"Multipoint", "Polygon", "Polyline", "Point"}
+        Dim types As ESRI.ArcGIS.Geometry.esriGeometryType() = {ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryMultipoint, ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon, _
+                                           ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline, ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint}
+        For i As Integer = 0 To sWords.Length - 1
+            If InStr(sFilter, sWords(i), CompareMethod.Text) > 0 Then
+                geometryType = types(i)
+                Exit For
+            End If
+        Next
+        Try
+            Dim pMap As IMap = CType(CType(AppState.MxApplication, IApplication).Document, IMxDocument).FocusMap
+            Dim pUID As New UIDClass()
+            pUID.Value = "{40A9E885-5533-11d0-98BE-00805F7CED21}" ' IFeatureLayer
+            Dim pEnumLayer As IEnumLayer = pMap.Layers(pUID, True)
+            Dim layerNames As New Collection
+            pEnumLayer.Reset()
+            Dim pLayer As ILayer = pEnumLayer.Next()
+            Do While pLayer IsNot Nothing
+                Dim pFeatureLayer As IFeatureLayer = TryCast(pLayer, IFeatureLayer)
+                If pFeatureLayer IsNot Nothing AndAlso pFeatureLayer.FeatureClass IsNot Nothing Then
+                    If geometryType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryAny OrElse pFeatureLayer.FeatureClass.ShapeType = geometryType Then layerNames.Add(pLayer.Name)
+                End If
+                pLayer = pEnumLayer.Next()
+            Loop
+            Return layerNames
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
+
 End Module
 End Namespace
