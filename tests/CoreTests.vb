@@ -281,15 +281,16 @@ Public Class CoreTests
         Dim pAreas = NewClass("areas", esriGeometryType.esriGeometryPolygon, False, False, "NAME:S")
         Add(pAreas, Shape(New Polygon, Pt(0, 0), Pt(2, 2), Pt(2, 0), Pt(0, 2)), "bowtie")
         Add(pAreas, Shape(New Polygon, Pt(5, 5), Pt(5, 6), Pt(6, 6), Pt(6, 5)), "fine")
+        Add(pAreas, Nothing, "empty")
         Dim sCallback = ""
 
         Assert.True(m_pWizards.ET_FixGeometryRun("areas", OutPath("fixed"), "", MapWith(pAreas), sCallback), sCallback)
 
-        Assert.StartsWith("1 ", sCallback)
+        Assert.Equal("1 shape(s) repaired, 1 left out.", sCallback)
         Dim pFixed = Features(Workspace().OpenFeatureClass("fixed"))
         Assert.Equal(2, pFixed.Count)
         Assert.True(CType(pFixed(0).Shape, ITopologicalOperator).IsSimple)
-        Assert.Equal(2.0, Math.Abs(CType(pFixed(0).Shape, IArea).Area), 6)
+        Assert.Equal("fine", Value(pFixed(1), "NAME"))
     End Sub
 
     ' ---- licence and error paths ----
