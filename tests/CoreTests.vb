@@ -5,6 +5,7 @@ Imports ESRI.ArcGIS.DataSourcesFile
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports GeoWizardsInterop
+Imports GeoTools.EmbeddedResources
 Imports Xunit
 
 ''' <summary>
@@ -166,9 +167,8 @@ Public Class CoreTests
         Add(pPoints, Pt(3, 4), 1, 11.0, 5.0, "second")
         Add(pPoints, Pt(8, 5), 2, 31.0, 3.0, "")
 
-        ' The tools pass their ZM code (resource 90717) and join the two fields with resource 45876;
-        ' both texts are empty here.
-        Dim pLines = m_pCore.PointToPolylineZM(pPoints, OutPath("routes"), "ROUTE", True, "LEN", "ELEV" & "" & "MEAS", "", "LABEL", m_sError)
+        ' As the tool passes them: its ZM code and the two fields joined by its separator.
+        Dim pLines = m_pCore.PointToPolylineZM(pPoints, OutPath("routes"), "ROUTE", True, "LEN", "ELEV" & GetString(45876) & "MEAS", GetString(90717), "LABEL", m_sError)
 
         Assert.True(pLines IsNot Nothing, m_sError)
         Dim pFeatures = Features(pLines)
@@ -190,7 +190,7 @@ Public Class CoreTests
         Add(pPoints, Pt(2, 2), 1, 12.0, 104.0, 3.0, 90.0)
         Add(pPoints, Pt(5, 5), 2, 20.0, 0.0, 0.0, 0.0)
 
-        Dim pPolygons = m_pCore.PointToPolygonZM(pPoints, OutPath("blocks"), "HEIGHT", True, "BASE", "ELEV" & "" & "MEAS", "", "BLOCK", m_sError)
+        Dim pPolygons = m_pCore.PointToPolygonZM(pPoints, OutPath("blocks"), "HEIGHT", True, "BASE", "ELEV" & GetString(45876) & "MEAS", GetString(90717), "BLOCK", m_sError)
 
         Assert.True(pPolygons IsNot Nothing, m_sError)
         ' Block 2 has one point only, which makes no ring.
