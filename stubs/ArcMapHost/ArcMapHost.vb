@@ -182,7 +182,7 @@ Module ArcMapHost
                 Dim message = parameter.Value.SetAsText(values(i))
                 If message IsNot Nothing AndAlso message.IsError() Then Console.WriteLine("SetAsText " & i & ": " & message.Description)
             End If
-            Console.WriteLine("Parameter " & i & " " & parameter.DisplayName & ": " & parameter.Value.GetAsText())
+            Console.WriteLine("Parameter " & i & " " & parameter.Name & " (" & parameter.Value.GetType().Name & "): " & parameter.Value.GetAsText())
         Next
         PrintMessages("Validate", tool.Validate(parameters, True, envMgr))
         If Not tool.IsLicensed() Then
