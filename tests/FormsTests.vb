@@ -17,7 +17,9 @@ Imports Xunit
 ''' </summary>
 <Collection("Forms")>
 Public Class FormsTests
+    Implements IDisposable
 
+    Private ReadOnly m_guard As New Timer With {.Interval = 2000}
     Private ReadOnly m_folder As String = Path.Combine(Path.GetTempPath(), "formstests_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
@@ -29,6 +31,13 @@ Public Class FormsTests
         map.AddLayer(NewLayer("points", esriGeometryType.esriGeometryPoint))
         map.AddLayer(NewLayer("multipoints", esriGeometryType.esriGeometryMultipoint))
         AppState.MxApplication = app
+        ' Closes any dialog that a broken rule opens modally, so the test fails instead of waiting.
+        AddHandler m_guard.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
+        m_guard.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_guard.Dispose()
     End Sub
 
     ' A feature layer over an empty shapefile of the given geometry type.
