@@ -143,6 +143,32 @@ Public Class FormsTests
         Assert.Equal(4, own)
     End Sub
 
+    ' Sets the Options dialog's one option as a user would.
+    Private Shared Sub SetWriteRunLog(ByVal value As Boolean)
+        Using options As New etgw_settings()
+            options.Show()
+            options.chkWriteLog.Checked = value
+            options.btnOK.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LogViewerShowsTheRunLogAndOptionsCanTurnItOff()
+        Dim entry As String = Guid.NewGuid().ToString("N")
+        InputDialogs.ShowMessage(entry, "FormsTests", True)
+        Using viewer As New ETGWViewlogFR()
+            viewer.Show()
+            Assert.Contains(entry, viewer.txtLog.Text)
+        End Using
+        SetWriteRunLog(False)
+        Try
+            InputDialogs.ShowMessage(entry & "off", "FormsTests", True)
+            Assert.DoesNotContain(entry & "off", File.ReadAllText(InputDialogs.LogPath))
+        Finally
+            SetWriteRunLog(True)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub LicenceManagerRefusesAKeyAndTheGateStaysShut()
         Using manager As New ETGWLM()
