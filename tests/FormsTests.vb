@@ -17,7 +17,9 @@ Imports Xunit
 ''' </summary>
 <Collection("Forms")>
 Public Class FormsTests
+    Implements IDisposable
 
+    Private ReadOnly m_guard As New Timer With {.Interval = 2000}
     Private ReadOnly m_folder As String = Path.Combine(Path.GetTempPath(), "formstests_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
@@ -29,6 +31,13 @@ Public Class FormsTests
         map.AddLayer(NewLayer("points", esriGeometryType.esriGeometryPoint))
         map.AddLayer(NewLayer("multipoints", esriGeometryType.esriGeometryMultipoint))
         AppState.MxApplication = app
+        ' Closes any dialog that a broken rule opens modally, so the test fails instead of waiting.
+        AddHandler m_guard.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
+        m_guard.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_guard.Dispose()
     End Sub
 
     ' A feature layer over an empty shapefile of the given geometry type.
@@ -132,6 +141,32 @@ Public Class FormsTests
             own += 1
         Next
         Assert.Equal(4, own)
+    End Sub
+
+    ' Sets the Options dialog's one option as a user would.
+    Private Shared Sub SetWriteRunLog(ByVal value As Boolean)
+        Using options As New etgw_settings()
+            options.Show()
+            options.chkWriteLog.Checked = value
+            options.btnOK.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LogViewerShowsTheRunLogAndOptionsCanTurnItOff()
+        Dim entry As String = Guid.NewGuid().ToString("N")
+        InputDialogs.ShowMessage(entry, "FormsTests", True)
+        Using viewer As New ETGWViewlogFR()
+            viewer.Show()
+            Assert.Contains(entry, viewer.txtLog.Text)
+        End Using
+        SetWriteRunLog(False)
+        Try
+            InputDialogs.ShowMessage(entry & "off", "FormsTests", True)
+            Assert.DoesNotContain(entry & "off", File.ReadAllText(InputDialogs.LogPath))
+        Finally
+            SetWriteRunLog(True)
+        End Try
     End Sub
 
     <Fact>
