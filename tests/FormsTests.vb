@@ -42,18 +42,7 @@ Public Class FormsTests
 
     ' A feature layer over an empty shapefile of the given geometry type.
     Private Function NewLayer(ByVal name As String, ByVal geometryType As esriGeometryType) As ILayer
-        Dim geometryDef As New GeometryDef()
-        CType(geometryDef, IGeometryDefEdit).GeometryType_2 = geometryType
-        Dim shape As New Field()
-        With CType(shape, IFieldEdit)
-            .Name_2 = "Shape"
-            .Type_2 = esriFieldType.esriFieldTypeGeometry
-            .GeometryDef_2 = geometryDef
-        End With
-        Dim fields As New Fields()
-        CType(fields, IFieldsEdit).AddField(shape)
-        Dim workspace = CType(New ShapefileWorkspaceFactory().OpenFromFile(m_folder, 0), IFeatureWorkspace)
-        Return New FeatureLayer With {.Name = name, .FeatureClass = workspace.CreateFeatureClass(name, fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")}
+        Return New FeatureLayer With {.Name = name, .FeatureClass = NewShapefile(m_folder, name, geometryType, False, False)}
     End Function
 
     Private Shared Function Items(ByVal combo As ComboBox) As String()

@@ -23,18 +23,7 @@ Public Class SupportTests
 
     ' An empty shapefile of the given geometry type in the test folder.
     Private Function NewClass(ByVal name As String, ByVal geometryType As esriGeometryType) As IFeatureClass
-        Dim geometryDef As New GeometryDef()
-        CType(geometryDef, IGeometryDefEdit).GeometryType_2 = geometryType
-        Dim shape As New Field()
-        With CType(shape, IFieldEdit)
-            .Name_2 = "Shape"
-            .Type_2 = esriFieldType.esriFieldTypeGeometry
-            .GeometryDef_2 = geometryDef
-        End With
-        Dim fields As New Fields()
-        CType(fields, IFieldsEdit).AddField(shape)
-        Dim workspace = CType(New ShapefileWorkspaceFactory().OpenFromFile(m_folder, 0), IFeatureWorkspace)
-        Return workspace.CreateFeatureClass(name, fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Return NewShapefile(m_folder, name, geometryType, False, False)
     End Function
 
     <Fact>
