@@ -163,7 +163,7 @@ Public Class FormsTests
         Using manager As New ETGWLM()
             manager.txtKey.Text = "ABCD-1234-EFGH-5678"
             manager.Show()
-            manager.btnApply.PerformClick()
+            manager.btnRegister.PerformClick()
             Assert.Equal("The key is not accepted.", manager.lblResult.Text)
         End Using
         Dim request As New ETGWRequest()

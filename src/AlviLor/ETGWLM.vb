@@ -1,11 +1,16 @@
 Namespace AlviLor
 ''' <summary>
-''' The licence manager. No key is accepted here: every key entered is refused.
+''' The licence manager: the registration form under its own title. No key is accepted here: every
+''' key entered is refused.
 ''' </summary>
 Public Class ETGWLM
+    Inherits RegisterForm
 
-    Private Sub btnApply_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnApply.Click
-        lblResult.Text = "The key is not accepted."
+    Public Sub New()
+        Name = "ETGWLM"
+        Text = "Licence manager"
+        lblKey.Text = "No licence is installed. Licence key:"
+        btnRegister.Text = "Apply"
     End Sub
 End Class
 End Namespace
