@@ -37,14 +37,8 @@ Partial Module WorkspaceHelpers
   ''' </summary>
   Private Function NewEmptyClass(ByVal sOutName As String, ByVal sGeometryKeyword As String, ByVal pSR As ISpatialReference, _
                                  ByVal bZ As Boolean, ByVal bM As Boolean) As IFeatureClass
-    Dim geometryType As esriGeometryType
-    Select Case UCase(sGeometryKeyword)
-      Case "POINT" : geometryType = esriGeometryType.esriGeometryPoint
-      Case "MULTIPOINT" : geometryType = esriGeometryType.esriGeometryMultipoint
-      Case "POLYLINE" : geometryType = esriGeometryType.esriGeometryPolyline
-      Case "POLYGON" : geometryType = esriGeometryType.esriGeometryPolygon
-      Case Else : Throw New ArgumentException("Unknown geometry type '" & sGeometryKeyword & "'.")
-    End Select
+    Dim geometryType As esriGeometryType = GeometryTypeOfKeyword(sGeometryKeyword)
+    If geometryType = esriGeometryType.esriGeometryNull Then Throw New ArgumentException("Unknown geometry type '" & sGeometryKeyword & "'.")
     Dim sError As String = ""
     Dim pFC As IFeatureClass = ETGW_CoreClass.CreateOutput(sOutName, geometryType, bZ, bM, pSR, New List(Of IField), sError)
     If pFC Is Nothing Then Throw New IO.IOException(sError)

@@ -16,13 +16,8 @@ Partial Module WorkspaceHelpers
                                            ByVal sConfigKeyword As String, ByVal fieldMap As Dictionary(Of String, String), _
                                            ByVal pSR As ISpatialReference, ByVal bZAware As Boolean, ByVal bMAware As Boolean) As IFeatureClass
     Try
-      Dim geometryType As esriGeometryType = pTemplateFC.ShapeType
-      Select Case UCase(sGeometryKeyword)
-        Case "POINT" : geometryType = esriGeometryType.esriGeometryPoint
-        Case "MULTIPOINT" : geometryType = esriGeometryType.esriGeometryMultipoint
-        Case "POLYLINE" : geometryType = esriGeometryType.esriGeometryPolyline
-        Case "POLYGON" : geometryType = esriGeometryType.esriGeometryPolygon
-      End Select
+      Dim geometryType As esriGeometryType = GeometryTypeOfKeyword(sGeometryKeyword)
+      If geometryType = esriGeometryType.esriGeometryNull Then geometryType = pTemplateFC.ShapeType
       Dim pFields As IFields = ET_ConvertToDbfFields(pTemplateFC.Fields, fieldMap, sOutName)
       If pFields Is Nothing Then Return Nothing
       Dim pAttributes As New List(Of IField)
@@ -38,6 +33,17 @@ Partial Module WorkspaceHelpers
       InputDialogs.ShowMessage(ex.Message & sCR, "CreateOutputFeatureClass", False)
       Return Nothing
     End Try
+  End Function
+
+  ''' <summary>The geometry type a keyword names (POINT, MULTIPOINT, POLYLINE, POLYGON); esriGeometryNull for any other.</summary>
+  Friend Function GeometryTypeOfKeyword(ByVal sKeyword As String) As esriGeometryType
+    Select Case UCase(sKeyword)
+      Case "POINT" : Return esriGeometryType.esriGeometryPoint
+      Case "MULTIPOINT" : Return esriGeometryType.esriGeometryMultipoint
+      Case "POLYLINE" : Return esriGeometryType.esriGeometryPolyline
+      Case "POLYGON" : Return esriGeometryType.esriGeometryPolygon
+    End Select
+    Return esriGeometryType.esriGeometryNull
   End Function
 
   ''' <summary>
