@@ -127,7 +127,7 @@ Public Class CoreTests
         Add(pParcels, Shape(New Polygon, Pt(0, 0, 1), Pt(0, 2, 1), Pt(2, 2, 1), Pt(2, 0, 1)), "Ann", 7)
         Dim sReturn = ""
 
-        Assert.True(m_pWizards.ET_ZMshapeToShapeRun("parcels", OutPath("plain"), "HIDE", "#", MapWith(pParcels), sReturn), sReturn)
+        Assert.True(m_pWizards.ET_PolygonZMToPointRun("parcels", OutPath("plain"), "HIDE", "#", MapWith(pParcels), sReturn), sReturn)
 
         Dim pPlain = Workspace().OpenFeatureClass("plain")
         Assert.Equal(esriGeometryType.esriGeometryPolygon, pPlain.ShapeType)
@@ -159,6 +159,10 @@ Public Class CoreTests
         Assert.Equal(2, pVertices.PointCount)
         Assert.Equal(11.0, pVertices.Point(1).Z, 6)
         Assert.Equal(5.0, pVertices.Point(1).M, 6)
+
+        ' The layer's query leaves the other routes out.
+        Dim pQueried = m_pCore.PointToPolylineZM(pPoints, OutPath("queried"), "ROUTE", False, "", "", "x", "", m_sError, New QueryFilter With {.WhereClause = "ROUTE = 2"})
+        Assert.Equal(2, CInt(Value(Features(pQueried).Single(), "ROUTE")))
     End Sub
 
     <Fact>
@@ -180,6 +184,10 @@ Public Class CoreTests
         Dim pVertices = CType(pFeature.Shape, IPointCollection)
         Assert.Contains(12.0, Enumerable.Range(0, pVertices.PointCount).Select(Function(i) pVertices.Point(i).Z))
         Assert.Contains(3.0, Enumerable.Range(0, pVertices.PointCount).Select(Function(i) pVertices.Point(i).M))
+
+        ' The layer's query takes block 2 alone, whose one point makes no ring.
+        Dim pQueried = m_pCore.PointToPolygonZM(pPoints, OutPath("queried"), "HEIGHT", False, "", "", "x", "BLOCK", m_sError, New QueryFilter With {.WhereClause = "BLOCK = 2"})
+        Assert.Empty(Features(pQueried))
     End Sub
 
     <Fact>
@@ -301,6 +309,32 @@ Public Class CoreTests
 
         Assert.Null(m_pCore.SplitPolylineBasic(pLines, OutPath("taken"), "NO_SNAP", 0, m_sError))
         Assert.Contains("exists", m_sError)
+        Assert.Equal(esriGeometryType.esriGeometryPoint, Workspace().OpenFeatureClass("taken").ShapeType)
+    End Sub
+
+    <Theory>
+    <InlineData("AlviLor.ET_GPPointToPolygonZM", "{pts}|{out}|ID|Z|#|#|#|#|#")>
+    <InlineData("AlviLor.ET_GPPointToPolylineZM", "{pts}|{out}|ID|Z|#|#|#|#|#")>
+    <InlineData("AlviLor.ET_GPMeasurePoints", "{pts}|{lines}|{out}|5|#")>
+    <InlineData("AlviLor.ET_GPSplitPolylinesBasic", "{lines}|{out}|NO_SNAP|1")>
+    Public Sub ToolStopsAtAnExistingOutputWhenOverwriteIsOff(sTool As String, sValues As String)
+        Dim pPoints = NewClass("pts", esriGeometryType.esriGeometryPoint, False, False, "ID:I")
+        Add(pPoints, Pt(0, 0), 1)
+        Dim pLines = NewClass("lines", esriGeometryType.esriGeometryPolyline, True, True)
+        Add(pLines, Shape(New Polyline, Pt(0, 0, 0, 0), Pt(1, 0, 0, 1)))
+        NewClass("taken", esriGeometryType.esriGeometryPoint, False, False, "A:I")
+        Dim pTool = CType(Activator.CreateInstance(GetType(ETGW_CoreClass).Assembly.GetType(sTool)), ESRI.ArcGIS.Geoprocessing.IGPFunction)
+        Dim pParameters = pTool.ParameterInfo
+        Dim sParts() As String = sValues.Replace("{pts}", OutPath("pts")).Replace("{lines}", OutPath("lines")).Replace("{out}", OutPath("taken")).Split("|"c)
+        For i As Integer = 0 To sParts.Length - 1
+            If sParts(i) <> "#" Then CType(pParameters.Element(i), ESRI.ArcGIS.Geoprocessing.IGPParameter).Value.SetAsText(sParts(i))
+        Next
+        Dim pMessages As IGPMessages = New GPMessages
+
+        ' Going on would reach the licence message, whose box keeps Execute from returning.
+        Assert.True(Threading.Tasks.Task.Run(Sub() pTool.Execute(pParameters, New ESRI.ArcGIS.esriSystem.CancelTracker, New ESRI.ArcGIS.Geoprocessing.GPEnvironmentManager, pMessages)).Wait(10000))
+        Assert.Equal(1, pMessages.Count)
+        Assert.True(pMessages.GetMessage(0).IsError())
         Assert.Equal(esriGeometryType.esriGeometryPoint, Workspace().OpenFeatureClass("taken").ShapeType)
     End Sub
 

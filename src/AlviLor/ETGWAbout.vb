@@ -130,6 +130,7 @@ Public NotInheritable Class ETGWAbout : Inherits BaseCommand
     End If
 
     Name.ShowDialog()
+    Name.Dispose()
   End Sub
 
 End Class

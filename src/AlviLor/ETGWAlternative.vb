@@ -125,6 +125,7 @@ Public NotInheritable Class ETGWAlternative : Inherits BaseCommand
       ETHL = New AlternativeForm
       If Not ETHL Is Nothing And ETHL.Disposing = False Then
         ETHL.ShowDialog()
+        ETHL.Dispose()
       End If
     Catch ex As Exception
       Dim retval As MsgBoxResult

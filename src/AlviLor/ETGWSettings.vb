@@ -80,6 +80,7 @@ Public NotInheritable Class ETGWSettings
                 frm.Left = left : frm.Top = top
             End If
             Dim result As DialogResult = frm.ShowDialog()
+            frm.Dispose()
         End If
     End Sub
 End Class

@@ -84,6 +84,7 @@ Public NotInheritable Class ETGWViewlog
                 frm.Left = left : frm.Top = top
             End If
             Dim result As DialogResult = frm.ShowDialog()
+            frm.Dispose()
         End If
     End Sub
 #End Region

@@ -173,7 +173,7 @@ Public Class ET_GPBatchDropZM
             Dim i As Integer
 
             ' The parameter definitions are built once and reused by later validations. Execute
-            ' overwrites this field with the values it receives.
+            ' reads its values through a local of the same name.
             If Not m_paramvalues Is Nothing Then
             Else
                 m_paramvalues = IGPFunction_ParameterInfo
@@ -248,7 +248,7 @@ Public Class ET_GPBatchDropZM
         Try
             ETWizard = New ETGW_CoreClass
 
-            m_paramvalues = paramvalues
+            Dim m_paramvalues As IArray = paramvalues
             Dim gPval As IGPParameter
             gPval = m_paramvalues.Element(0)
             m_inputFC = gPval.Value

@@ -439,8 +439,9 @@ Public Class ET_GPMeasurePoints
         Try
             meODWGCreatorCore = New ETGW_CoreClass
 
-            ' From here on, the runtime values replace the cached definitions.
-            gpvParameters = paramvalues
+            ' From here on, a local gpvParameters holds the runtime values; the field keeps the
+            ' cached definitions.
+            Dim gpvParameters As IArray = paramvalues
 
 
             'InPoints FS
@@ -478,6 +479,7 @@ Public Class ET_GPMeasurePoints
                     gpUtilities.Delete(gpValue)
                 Else
                     message.AddError(2, outStr & EmbeddedResources.GetString(83098)) '" - Output already exists")
+                    Exit Sub
                 End If
             End If
 

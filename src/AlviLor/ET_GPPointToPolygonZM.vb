@@ -436,8 +436,9 @@ Public Class ET_GPPointToPolygonZM
 
         Try
             ctu = New GeoWizardsInterop.ETGW_CoreClass
-            ' From here cts refers to the runtime values, not the definitions.
-            cts = paramvalues
+            ' From here cts is a local holding the runtime values; the field keeps the definitions
+            ' that Validate cached.
+            Dim cts As IArray = paramvalues
             'Get the input feature class
             p1 = cts.Element(0)
             ctr = p1.Value
@@ -458,6 +459,7 @@ Public Class ET_GPPointToPolygonZM
                     ctt.Delete(ctr)
                 Else
                     message.AddError(2, eeb & EmbeddedResources.GetString(83098)) 'already exists
+                    Return
                 End If
             End If
 
@@ -538,7 +540,7 @@ Public Class ET_GPPointToPolygonZM
             AppState.InitProgress()
             ' efq is filled by the core with error detail. A Nothing result means the output was
             ' not created.
-            Dim eft As IFeatureClass = ctu.PointToPolygonZM(eef, eeb, ctf, ctoo, eee, eec, cti, eeg, efq)
+            Dim eft As IFeatureClass = ctu.PointToPolygonZM(eef, eeb, ctf, ctoo, eee, eec, cti, eeg, efq, efk)
             If eft Is Nothing Then
                 message.AddError(2, EmbeddedResources.GetString(90916) & efq) 'An error has occurred. Operation aborted. 
                 Return

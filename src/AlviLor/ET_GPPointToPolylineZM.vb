@@ -459,7 +459,8 @@ Public Class ET_GPPointToPolylineZM
         Try
             ' A fresh core object is used for each run.
             etgpcore = New GeoWizardsInterop.ETGW_CoreClass
-            argArray = paramvalues
+            ' A local argArray holds the runtime values; the field keeps the cached definitions.
+            Dim argArray As IArray = paramvalues
             Dim doInParam As IGPParameter = argArray.Element(0)
             argValue = doInParam.Value
             ' Values that arrive as variables are unpacked to their underlying value before use.
@@ -478,13 +479,14 @@ Public Class ET_GPPointToPolylineZM
             Dim outFCName As String = argValue.GetAsText
             Dim geoProcessor As IGeoProcessorSettings = envMgr
             ' An existing output is deleted only when the overwrite setting is on. Otherwise an
-            ' error is added.
+            ' error is added and the run stops.
             If GPUtilities.Exists(argValue) Then
                 If geoProcessor.OverwriteOutput = True Then
                     message.AddWarning(outFCName & GeoTools.EmbeddedResources.GetString(83035))
                     GPUtilities.Delete(argValue)
                 Else
                     message.AddError(2, outFCName & GeoTools.EmbeddedResources.GetString(83098))
+                    Exit Sub
                 End If
             End If
 
@@ -583,7 +585,7 @@ Public Class ET_GPPointToPolylineZM
             ' The argument order differs from the parameter order: the statistics flag and length
             ' field come before comRoutes and the subtype, and the text field comes last. Whatever
             ' resErrorMessage holds after the call is appended to the failure error.
-            m_OutFeatureClass = etgpcore.PointToPolylineZM(m_InFeatureClass, outFCName, inPolylineIDField, ZorM, inLengthField, comRoutes, inCFType, inTextField, resErrorMessage)
+            m_OutFeatureClass = etgpcore.PointToPolylineZM(m_InFeatureClass, outFCName, inPolylineIDField, ZorM, inLengthField, comRoutes, inCFType, inTextField, resErrorMessage, pQueryFilter)
 
             ' A call that returns no feature class counts as failure, and the error includes the
             ' core's message text.

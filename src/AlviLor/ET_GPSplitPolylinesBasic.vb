@@ -301,7 +301,8 @@ Public Class ET_GPSplitPolylinesBasic
         Try
 
             m_Logfile = New ETGW_CoreClass
-            m_paramvalues = paramvalues
+            ' A local m_paramvalues holds the runtime values; the field keeps the cached definitions.
+            Dim m_paramvalues As IArray = paramvalues
 
             Dim param = CType(m_paramvalues.Element(0), IGPParameter)
             m_value = param.Value
@@ -324,6 +325,7 @@ Public Class ET_GPSplitPolylinesBasic
                     m_gpUtilities3.Delete(m_value)
                 Else
                     message.AddError(2, outPath + "already exists and overwrite Output is Not Enabled ")
+                    Exit Sub
                 End If
             End If
             param = CType(m_paramvalues.Element(2), IGPParameter)

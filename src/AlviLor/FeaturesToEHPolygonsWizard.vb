@@ -179,15 +179,17 @@ Public Class FeaturesToEHPolygonsWizard
             End If
         End If
 
-        ' The dissolve choice is passed on by suffixing the mode. The three options share one
-        ' group and option 0 starts checked, so exactly one branch applies.
+        ' The dissolve choice is passed on by suffixing the mode in sMode; sFun stays as it is for
+        ' the help and a later Finish. The three options share one group and option 0 starts
+        ' checked, so exactly one branch applies.
+        Dim sMode As String = sFun
         If sFun = "ET4" Then
             If Me.OrientationOption0.Checked Then
-                sFun = "ET4_1"
+                sMode = "ET4_1"
             ElseIf Me.OrientationOption1.Checked Then
-                sFun = "ET4_2"
+                sMode = "ET4_2"
             ElseIf Me.OrientationOption2.Checked Then
-                sFun = "ET4_3"
+                sMode = "ET4_3"
             End If
         End If
 
@@ -204,11 +206,11 @@ Public Class FeaturesToEHPolygonsWizard
         End If
 
         ' Only the fix-geometry mode uses ET_FixGeometryRun. Every other mode, including the three
-        ' ET4 variants, is handed to ET_FeaturesToEHPolygonRun as sFun.
+        ' ET4 variants, is handed to ET_FeaturesToEHPolygonRun as sMode.
         If sFun = EmbeddedResources.GetString(72077) Then
             ok = ET1.ET_FixGeometryRun(strLayer, outFile, sVerboseMode, pMap, strCallback)
         Else
-            ok = ET1.ET_FeaturesToEHPolygonRun(strLayer, outFile, EmbeddedResources.GetString(51940), sFun, sVerboseMode, pMap, strCallback)
+            ok = ET1.ET_FeaturesToEHPolygonRun(strLayer, outFile, EmbeddedResources.GetString(51940), sMode, sVerboseMode, pMap, strCallback)
         End If
 
         If ok Then

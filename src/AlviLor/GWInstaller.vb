@@ -44,7 +44,9 @@ Namespace AlviLor
         ' This must match the Uninstall arguments except for gh(126048), which Uninstall replaces
         ' with gh(126059).
         Dim myArguments As String = EmbeddedResources.GetString(126019) + Esricode + EmbeddedResources.GetString(126048) + argument + EmbeddedResources.GetString(48671)
-        Dim Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(ESRIInstalllation, myArguments)
+        Using Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(ESRIInstalllation, myArguments)
+            Process.WaitForExit()
+        End Using
 
 	End Sub
 
@@ -73,7 +75,9 @@ Namespace AlviLor
 		installationLocation = Me.GetType.Assembly.Location
 		Dim argument As String = installationLocation
         myArguments = EmbeddedResources.GetString(126019) + Esricode + EmbeddedResources.GetString(126059) + argument + EmbeddedResources.GetString(48671)
-		Dim Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(ESRIInstalllation, myArguments)
+		Using Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(ESRIInstalllation, myArguments)
+			Process.WaitForExit()
+		End Using
     End Sub
 
 #Region "Component Designer generated code "

@@ -184,13 +184,13 @@ Public Class ZMToPlainWizard
         sHiddenField = ""
 
         If sFrmType = "转换Polygon类型" Then
-            bRet = WGTEGeneralFR.ET_ZMshapeToShapeRun(sInFC, sOutFC, sHiddenField, sNta, pMap, sReturnFC)
-        ElseIf sFrmType = "转换Polyline类型" Then
             bRet = WGTEGeneralFR.ET_PolygonZMToPointRun(sInFC, sOutFC, sHiddenField, sNta, pMap, sReturnFC)
-        ElseIf sFrmType = "转换Point类型" Then
+        ElseIf sFrmType = "转换Polyline类型" Then
             bRet = WGTEGeneralFR.ET_PolylineZMToPointRun(sInFC, sOutFC, sHiddenField, sNta, pMap, sReturnFC)
-        ElseIf sFrmType = "转换Multipoint类型" Then
+        ElseIf sFrmType = "转换Point类型" Then
             bRet = WGTEGeneralFR.ET_PointZMToPointRun(sInFC, sOutFC, sHiddenField, sNta, pMap, sReturnFC)
+        ElseIf sFrmType = "转换Multipoint类型" Then
+            bRet = WGTEGeneralFR.ET_ZMshapeToShapeRun(sInFC, sOutFC, sHiddenField, sNta, pMap, sReturnFC)
         End If
 
         If bRet = True Then

@@ -36,6 +36,7 @@ Public Class frmETGWCommand
         Dim wizard As New GeoTools.AlternativeForm
         If Not (Not wizard Is Nothing And Not wizard.Disposing) Then Return
         Dim dr As DialogResult = wizard.ShowDialog()
+        wizard.Dispose()
 
     End Sub
 
@@ -55,6 +56,7 @@ Public Class frmETGWCommand
             f = New GeoTools.AlternativeForm
             If Not f Is Nothing And Not f.Disposing Then
                 Dim dr As DialogResult = f.ShowDialog()
+                f.Dispose()
             End If
         Catch ex As Exception
             ' Any exception above ends here, including one from a Nothing editor; Err.Description

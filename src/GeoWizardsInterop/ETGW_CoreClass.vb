@@ -56,9 +56,10 @@ Partial Public Class ETGW_CoreClass
     ''' <summary>
     ''' One polyline per value of sIdField through its points in OID order. Z and/or M come from the
     ''' field(s) in sZMFields as sZMType says; with bStats the length goes into sLengthField. The
-    ''' first point's id and text values are carried to the line.
+    ''' first point's id and text values are carried to the line. Only the points that pFilter
+    ''' takes (the layer's selection or query) are used, when it is given.
     ''' </summary>
-    Public Function PointToPolylineZM(ByVal pPoints As IFeatureClass, ByVal sOutFC As String, ByVal sIdField As String, ByVal bStats As Boolean, ByVal sLengthField As String, ByVal sZMFields As String, ByVal sZMType As String, ByVal sTextField As String, ByRef sError As String) As IFeatureClass
+    Public Function PointToPolylineZM(ByVal pPoints As IFeatureClass, ByVal sOutFC As String, ByVal sIdField As String, ByVal bStats As Boolean, ByVal sLengthField As String, ByVal sZMFields As String, ByVal sZMType As String, ByVal sTextField As String, ByRef sError As String, Optional ByVal pFilter As IQueryFilter = Nothing) As IFeatureClass
         Try
             If Not CheckInput(pPoints, sError) Then Return Nothing
             Dim lIdField As Integer = RequiredField(pPoints, sIdField, sError)
@@ -82,7 +83,7 @@ Partial Public Class ETGW_CoreClass
             Dim pOutFC As IFeatureClass = CreateOutput(sOutFC, esriGeometryType.esriGeometryPolyline, lZField >= 0, lMField >= 0, SpatialReferenceOf(pPoints), pFields, sError)
             If pOutFC Is Nothing Then Return Nothing
             Dim pCursor As IFeatureCursor = pOutFC.Insert(True)
-            For Each pGroup As List(Of IFeature) In GroupFeatures(pPoints, lIdField)
+            For Each pGroup As List(Of IFeature) In GroupFeatures(pPoints, lIdField, pFilter)
                 ' A line needs two points.
                 If pGroup.Count < 2 Then Continue For
                 Dim pLine As IPointCollection = NewShape(New Polyline, lZField >= 0, lMField >= 0)
@@ -105,9 +106,9 @@ Partial Public Class ETGW_CoreClass
     ''' One polygon per value of sCaseField (one for all points when it is empty), its ring through
     ''' the points in OID order. Z and/or M as in PointToPolylineZM; with bTranslate each Z is
     ''' reduced by the point's value in sTranslationField. The first point's height and case values
-    ''' are carried to the polygon.
+    ''' are carried to the polygon. Only the points that pFilter takes are used, when it is given.
     ''' </summary>
-    Public Function PointToPolygonZM(ByVal pPoints As IFeatureClass, ByVal sOutFC As String, ByVal sHeightField As String, ByVal bTranslate As Boolean, ByVal sTranslationField As String, ByVal sZMFields As String, ByVal sZMType As String, ByVal sCaseField As String, ByRef sError As String) As IFeatureClass
+    Public Function PointToPolygonZM(ByVal pPoints As IFeatureClass, ByVal sOutFC As String, ByVal sHeightField As String, ByVal bTranslate As Boolean, ByVal sTranslationField As String, ByVal sZMFields As String, ByVal sZMType As String, ByVal sCaseField As String, ByRef sError As String, Optional ByVal pFilter As IQueryFilter = Nothing) As IFeatureClass
         Try
             If Not CheckInput(pPoints, sError) Then Return Nothing
             Dim pFields As New List(Of IField)
@@ -129,7 +130,7 @@ Partial Public Class ETGW_CoreClass
             Dim pOutFC As IFeatureClass = CreateOutput(sOutFC, esriGeometryType.esriGeometryPolygon, lZField >= 0, lMField >= 0, SpatialReferenceOf(pPoints), pFields, sError)
             If pOutFC Is Nothing Then Return Nothing
             Dim pCursor As IFeatureCursor = pOutFC.Insert(True)
-            For Each pGroup As List(Of IFeature) In GroupFeatures(pPoints, lCaseField)
+            For Each pGroup As List(Of IFeature) In GroupFeatures(pPoints, lCaseField, pFilter)
                 ' A ring needs three points.
                 If pGroup.Count < 3 Then Continue For
                 Dim pRing As IPointCollection = NewShape(New Polygon, lZField >= 0, lMField >= 0)
@@ -447,11 +448,11 @@ Partial Public Class ETGW_CoreClass
         Return CType(pFC, IGeoDataset).SpatialReference
     End Function
 
-    ''' <summary>The features of pFC in OID order, grouped by the value of field lField in order of first appearance (-1: one group).</summary>
-    Friend Shared Function GroupFeatures(ByVal pFC As IFeatureClass, ByVal lField As Integer) As List(Of List(Of IFeature))
+    ''' <summary>The features of pFC (those pFilter takes, when given) in OID order, grouped by the value of field lField in order of first appearance (-1: one group).</summary>
+    Friend Shared Function GroupFeatures(ByVal pFC As IFeatureClass, ByVal lField As Integer, Optional ByVal pFilter As IQueryFilter = Nothing) As List(Of List(Of IFeature))
         Dim pGroups As New List(Of List(Of IFeature))
         Dim pByValue As New Dictionary(Of String, List(Of IFeature))
-        Dim pCursor As IFeatureCursor = pFC.Search(Nothing, False)
+        Dim pCursor As IFeatureCursor = pFC.Search(pFilter, False)
         Dim pFeature As IFeature = pCursor.NextFeature
         Do Until pFeature Is Nothing
             Dim sKey As String = If(lField < 0, "", Convert.ToString(pFeature.Value(lField)))

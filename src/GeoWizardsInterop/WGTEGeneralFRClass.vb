@@ -40,22 +40,22 @@ Partial Public Class WGTEGeneralFRClass
         Return True
     End Function
 
-    ''' <summary>ZM-to-plain wizard, polygon layers: the layer copied to sOutFC without Z and M.</summary>
+    ''' <summary>ZM-to-plain wizard, multipoint layers: the layer copied to sOutFC without Z and M.</summary>
     Public Function ET_ZMshapeToShapeRun(ByVal sInFC As String, ByVal sOutFC As String, ByVal sHiddenField As String, ByVal sNta As String, ByVal pMap As IMap, ByRef sReturnFC As String) As Boolean
         Return LayerWithoutZM(sInFC, sOutFC, sHiddenField, pMap, sReturnFC)
     End Function
 
-    ''' <summary>ZM-to-plain wizard, polyline layers: the layer copied to sOutFC without Z and M.</summary>
+    ''' <summary>ZM-to-plain wizard, polygon layers: the layer copied to sOutFC without Z and M.</summary>
     Public Function ET_PolygonZMToPointRun(ByVal sInFC As String, ByVal sOutFC As String, ByVal sHiddenField As String, ByVal sNta As String, ByVal pMap As IMap, ByRef sReturnFC As String) As Boolean
         Return LayerWithoutZM(sInFC, sOutFC, sHiddenField, pMap, sReturnFC)
     End Function
 
-    ''' <summary>ZM-to-plain wizard, point layers: the layer copied to sOutFC without Z and M.</summary>
+    ''' <summary>ZM-to-plain wizard, polyline layers: the layer copied to sOutFC without Z and M.</summary>
     Public Function ET_PolylineZMToPointRun(ByVal sInFC As String, ByVal sOutFC As String, ByVal sHiddenField As String, ByVal sNta As String, ByVal pMap As IMap, ByRef sReturnFC As String) As Boolean
         Return LayerWithoutZM(sInFC, sOutFC, sHiddenField, pMap, sReturnFC)
     End Function
 
-    ''' <summary>ZM-to-plain wizard, multipoint layers: the layer copied to sOutFC without Z and M.</summary>
+    ''' <summary>ZM-to-plain wizard, point layers: the layer copied to sOutFC without Z and M.</summary>
     Public Function ET_PointZMToPointRun(ByVal sInFC As String, ByVal sOutFC As String, ByVal sHiddenField As String, ByVal sNta As String, ByVal pMap As IMap, ByRef sReturnFC As String) As Boolean
         Return LayerWithoutZM(sInFC, sOutFC, sHiddenField, pMap, sReturnFC)
     End Function
