@@ -28,6 +28,7 @@ Partial Module AllocationTools
         Dim inFeatureBuffer As IFeatureBuffer = Nothing
         Dim inFacCursor As IFeatureCursor = Nothing
         Dim inFacFeatureBuffer As IFeatureBuffer = Nothing
+        Dim inCursor As IFeatureCursor = Nothing
         Dim pProgressDialog As IProgressDialog2 = Nothing
         Dim pStepProgressor As IStepProgressor = Nothing
         Dim pTrackCancel As ITrackCancel = Nothing
@@ -151,7 +152,6 @@ Partial Module AllocationTools
 
             lJob = 2
             Dim customer As NetworkData.ETNPoint
-            Dim inCursor As IFeatureCursor
             Dim pFeat As IFeature
             Dim pMAware As IMAware
             Dim pPoint0 As IPoint
@@ -239,6 +239,7 @@ Partial Module AllocationTools
             lPDCurPos = PolygonTools.ET_InitializeProgDialog(pProgressDialog, pStepProgressor, pTrackCancel, numFeatures, _
                 stepSize, sMsgHeader, sMsgText, True)
 
+            GeoHelpers.ET_ReleaseCOMObject(inCursor)
             inCursor = pCustomersFC.Search(Nothing, False)
             pFeat = inCursor.NextFeature()
             Dim l As Integer = 0
@@ -589,6 +590,7 @@ Partial Module AllocationTools
             GeoHelpers.ET_ReleaseCOMObject(inFeatureBuffer)
             GeoHelpers.ET_ReleaseCOMObject(inFacCursor)
             GeoHelpers.ET_ReleaseCOMObject(inFacFeatureBuffer)
+            GeoHelpers.ET_ReleaseCOMObject(inCursor)
             GeoHelpers.ET_ReleaseCOMObject(pTrackCancel)
             GeoHelpers.ET_ReleaseCOMObject(pProgressDialog)
 

@@ -77,7 +77,8 @@ Partial Module PolygonTools
       iRet = ETWTool.ETM_WritePointCoords(pInFeatureClass, sDGD, c_pFldID, pSRef, dZvalue, iMaxPtDens, sPtOwner, pDSID, sMessage)
 
       ' A negative count is an error described in sMessage. Fewer than three points cannot form
-      ' Thiessen polygons, so the tool stops before starting the helper.
+      ' Thiessen polygons, so the tool removes the point file and stops before starting the helper.
+      If iRet < 3 Then My.Computer.FileSystem.DeleteFile(sDGD)
       If iRet < 0 Then
         InputDialogs.ShowMessage(sMessage, c_asmTitle, False)
         Return Nothing
@@ -111,6 +112,7 @@ Partial Module PolygonTools
         If nProcess.HasExited = True Then
           iExCode = nProcess.ExitCode
         End If
+        nProcess.Dispose()
 
         ' Helper exit codes: a negative code means success, and its magnitude is passed on as the
         ' count (-250 gives 250). 1000001 means the user cancelled. Any other code, including 0,
@@ -202,6 +204,7 @@ Partial Module PolygonTools
       'This is the call to the Mutext, create a DGD file
       If Not ETWTool.ETM_WritePolygonsDGD(pInFeatureClass, sDGD, False, 0, dAggTol / 2, iMaxPtDens, sFld, pDSID, sMessage, iCancel) Then
         InputDialogs.ShowMessage(c_pMsgTool002, c_ApName, False)
+        My.Computer.FileSystem.DeleteFile(sDGD)
         Return Nothing
       End If
 
@@ -228,6 +231,7 @@ Partial Module PolygonTools
         If nProcess.HasExited Then
           iExitCode = nProcess.ExitCode
         End If
+        nProcess.Dispose()
 
         If iExitCode < 0 Then
           Dim iNoPts As Integer = -iExitCode
@@ -314,6 +318,7 @@ Partial Module PolygonTools
       If Not ETWTool.ETM_WritePolygonsDGD(pInFeatureClass, sDGD, True, dMin / 10, _
                                            dMax / 2, iMaxPtDens, sFld, pDSID, sMessage, iCancel) Then
         InputDialogs.ShowMessage(c_pMsgTool002, c_ApName, False)
+        My.Computer.FileSystem.DeleteFile(sDGD)
         Return Nothing
       End If
 
@@ -345,6 +350,7 @@ Partial Module PolygonTools
         If nProcess.HasExited Then
           iExitCode = nProcess.ExitCode
         End If
+        nProcess.Dispose()
 
         If iExitCode < 0 Then
           Dim iNoPts As Integer = -iExitCode
@@ -523,6 +529,7 @@ Partial Module PolygonTools
           If nProcess.HasExited = True Then
             iExitCode = nProcess.ExitCode
           End If
+          nProcess.Dispose()
 
           If iExitCode < 0 Then
             Dim iNoPts As Integer = -iExitCode
@@ -652,6 +659,7 @@ Partial Module PolygonTools
           If nProcess.HasExited = True Then
             iExitCode = nProcess.ExitCode
           End If
+          nProcess.Dispose()
 
           If iExitCode < 0 Then
             If pntFC Is Nothing Then
@@ -770,6 +778,7 @@ Partial Module PolygonTools
           If nProcess.HasExited = True Then
             iExitCode = nProcess.ExitCode
           End If
+          nProcess.Dispose()
 
           If iExitCode < 0 Then
             bOk = ETWTool.ETM_AppendGapPolygons(pOutputFC, sDat, sPntOwner, sMessage, iCancel)

@@ -285,7 +285,7 @@ Module SpatialTools
             ' Cancel is False here only after a user cancel. The output class has been created but
             ' is not returned.
             If Cancel = False Then
-                InputDialogs.ShowMessage(Err.Description & GeoHelpers.GetErrorInfo(), EmbeddedResources.GetString(56950), False)
+                InputDialogs.ShowMessage("The operation was cancelled.", EmbeddedResources.GetString(56950), False)
 
                 Exit Function
             End If
@@ -562,7 +562,7 @@ Module SpatialTools
             lStep = 8
 
             If Cancel = False Then
-                InputDialogs.ShowMessage(Err.Description & GeoHelpers.GetErrorInfo(), EmbeddedResources.GetString(57554), False)
+                InputDialogs.ShowMessage("The operation was cancelled.", EmbeddedResources.GetString(57554), False)
                 Exit Function
             End If
 
@@ -849,6 +849,9 @@ Module SpatialTools
                 pFeature = pFCursor.NextFeature
             End While
 
+            pICursor.Flush()
+            GeoHelpers.ET_ReleaseCOMObject(pICursor)
+            GeoHelpers.ET_ReleaseCOMObject(pFBuffer)
             pICursor = Nothing
             pFBuffer = Nothing
             pPDialog.HideDialog()
@@ -870,6 +873,7 @@ Module SpatialTools
             GeoHelpers.ET_ReleaseCOMObject(pICursor)
             GeoHelpers.ET_ReleaseCOMObject(pFBuffer)
             GeoHelpers.ET_ReleaseCOMObject(pFCursor)
+            Cancel = PolygonTools.ET_FinalizeProgDialog(pPDialog, pStepProgressor, pTrackCancel)
         End Try
 
     End Function

@@ -242,7 +242,7 @@ Partial Module SpatialTools2
 
             While lCounter < lNumberPoints
 
-                pRow = Rnd() 'Rnd between 0 and 1
+                pRow = Round(Rnd(), iPrec) 'Rnd between 0 and 1, kept to iPrec decimals as the key
 
                 ' Draws outside the window are discarded without counting, so a narrow window
                 ' needs many draws per point.

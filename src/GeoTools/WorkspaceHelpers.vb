@@ -169,7 +169,7 @@ Partial Module WorkspaceHelpers
             If aFieldNames.Contains(sShortFieldNameTarget) Then
               Dim idx As Integer = 1
               Do
-                sShortFieldNameTarget = Left(sFieldNameTarget, 8) & CStr(idx)
+                sShortFieldNameTarget = Replace(Left(sFieldNameTarget, 8), Chr(160), "_") & CStr(idx)
                 idx += 1
                 If idx > 98 Then
                   Exit Do
@@ -185,7 +185,7 @@ Partial Module WorkspaceHelpers
             If aFieldNames.Contains(sShortFieldNameTarget) Then
               Dim idx As Integer = 1
               Do
-                sShortFieldNameTarget = Left(sFieldNameTarget, 8) & CStr(idx)
+                sShortFieldNameTarget = Replace(Left(sFieldNameTarget, 8), Chr(160), "_") & CStr(idx)
                 idx += 1
                 If idx > 98 Then
                   Exit Do
