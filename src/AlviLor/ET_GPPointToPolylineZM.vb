@@ -18,7 +18,7 @@ Public Class ET_GPPointToPolylineZM
     ''' </summary>
     Private argValue As IGPValue
     ''' <summary>
-    ''' Parameter definitions cached by Validate. Execute replaces this with the run's values.
+    ''' Parameter definitions cached by Validate.
     ''' </summary>
     Private argArray As IArray
     Private GPUtilities As ESRI.ArcGIS.Geoprocessing.GPUtilities = New ESRI.ArcGIS.Geoprocessing.GPUtilities
