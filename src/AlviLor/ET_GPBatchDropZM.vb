@@ -21,7 +21,7 @@ Namespace AlviLor
 Public Class ET_GPBatchDropZM
     Implements IGPFunction
     Dim m_paramvalues As IArray
-    Dim m_inputFC As IGPValue
+    Dim m_gpValue As IGPValue
     Dim m_gpUtilities As GPUtilities
     Dim ETWizard As ETGW_CoreClass
 
@@ -187,16 +187,16 @@ Public Class ET_GPBatchDropZM
                 gpParameter = paramvalues.Element(i)
 
                 'Get actual object
-                m_inputFC = m_gpUtilities.UnpackGPValue(gpParameter)
+                m_gpValue = m_gpUtilities.UnpackGPValue(gpParameter)
 
                 msgDesc = gpMessages.GetMessage(i)
                 ' Empty values are skipped here. Whether a required parameter is missing is left
                 ' to InternalValidate.
-                If Not (m_inputFC.IsEmpty()) Then
+                If Not (m_gpValue.IsEmpty()) Then
                     If i = 0 Then 'Layers to be ZM-dropped
 
                     ElseIf i = 1 Then 'Output location
-                        Outfile = m_inputFC.GetAsText()
+                        Outfile = m_gpValue.GetAsText()
                         ' Connection-file paths are turned into another path first, and the
                         ' directory test runs on the path that comes back.
                         If Outfile.Contains("Database Connections") Then
@@ -251,17 +251,17 @@ Public Class ET_GPBatchDropZM
             Dim m_paramvalues As IArray = paramvalues
             Dim gPval As IGPParameter
             gPval = m_paramvalues.Element(0)
-            m_inputFC = gPval.Value
+            m_gpValue = gPval.Value
 
 
             ' A value can arrive as a variable rather than a direct value, so it is unpacked
             ' before it is read.
-            If TypeOf m_inputFC Is IGPVariable Then
-                m_inputFC = m_gpUtilities.UnpackGPValue(m_inputFC)
+            If TypeOf m_gpValue Is IGPVariable Then
+                m_gpValue = m_gpUtilities.UnpackGPValue(m_gpValue)
             End If
 
             Dim RL_InputValueTable As IGPValueTable
-            RL_InputValueTable = m_inputFC
+            RL_InputValueTable = m_gpValue
             Dim layers() As IFeatureClass
             ' ReDim takes the upper bound, so the array has RecordCount + 1 slots. For example, 3
             ' rows give slots 0 to 3, and slot 3 is never filled by the loop below.
@@ -269,34 +269,34 @@ Public Class ET_GPBatchDropZM
             Dim InputValue As IGPValue
             Dim i As Integer
             Dim alyr As IFeatureClass = Nothing
-            Dim dummy2 As IQueryFilter
+            Dim queryFilter As IQueryFilter
             For i = 0 To RL_InputValueTable.RecordCount - 1
                 InputValue = RL_InputValueTable.GetValue(i, 0)
                 ' Rows that are empty or whose data does not exist leave their slot as Nothing, so
                 ' the array handed on can contain Nothing entries.
                 If Not (InputValue.IsEmpty()) Then
                     If m_gpUtilities.Exists(InputValue) Then
-                        dummy2 = Nothing
-                        m_gpUtilities.DecodeFeatureLayer(InputValue, alyr, dummy2)
+                        queryFilter = Nothing
+                        m_gpUtilities.DecodeFeatureLayer(InputValue, alyr, queryFilter)
                         layers(i) = alyr
                     End If
                 End If
             Next i
 
             gPval = m_paramvalues.Element(1)
-            m_inputFC = gPval.Value
-            If TypeOf m_inputFC Is IGPVariable Then
-                m_inputFC = m_gpUtilities.UnpackGPValue(m_inputFC)
+            m_gpValue = gPval.Value
+            If TypeOf m_gpValue Is IGPVariable Then
+                m_gpValue = m_gpUtilities.UnpackGPValue(m_gpValue)
             End If
-            Outfile = m_inputFC.GetAsText()
+            Outfile = m_gpValue.GetAsText()
 
 
             gPval = m_paramvalues.Element(2)
-            m_inputFC = gPval.Value
-            If TypeOf m_inputFC Is IGPVariable Then
-                m_inputFC = m_gpUtilities.UnpackGPValue(m_inputFC)
+            m_gpValue = gPval.Value
+            If TypeOf m_gpValue Is IGPVariable Then
+                m_gpValue = m_gpUtilities.UnpackGPValue(m_gpValue)
             End If
-            thisSuffix = m_inputFC.GetAsText()
+            thisSuffix = m_gpValue.GetAsText()
 
             ' When this check fails, the tool shows a message and returns without adding anything
             ' to the geoprocessing messages.
@@ -305,12 +305,12 @@ Public Class ET_GPBatchDropZM
                 Exit Sub
             End If
 
-            Dim Dummy As String = ""
+            Dim errorText As String = ""
             AppState.InitProgress()
-            ' On False, the text in Dummy is reported as the error, and nothing else is added to
+            ' On False, the text in errorText is reported as the error, and nothing else is added to
             ' the messages.
-            If (Not (ETWizard.BatchDropZM(CType(layers, System.Array), Outfile, thisSuffix, Dummy))) Then
-                message.AddError(2, "Error : " & Dummy)
+            If (Not (ETWizard.BatchDropZM(CType(layers, System.Array), Outfile, thisSuffix, errorText))) Then
+                message.AddError(2, "Error : " & errorText)
                 Exit Sub
             End If
 

@@ -17,7 +17,7 @@ Public Class ET_GPSplitPolylinesBasic
     ''' </summary>
     Private m_value As IGPValue
     Private m_paramvalues As IArray
-    Private m_gpUtilities3 As GPUtilities = New GPUtilities
+    Private m_gpUtilities As GPUtilities = New GPUtilities
     Private m_Logfile As ETGW_CoreClass
 
     Private ReadOnly Property IGPFunction_DisplayName() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DisplayName
@@ -164,7 +164,7 @@ Public Class ET_GPSplitPolylinesBasic
             ' InternalValidate checks the entered values against.
             If m_paramvalues Is Nothing Then m_paramvalues = IGPFunction_ParameterInfo
 
-            pMessages = m_gpUtilities3.InternalValidate(m_paramvalues, paramvalues, updateValues, True, envMgr)
+            pMessages = m_gpUtilities.InternalValidate(m_paramvalues, paramvalues, updateValues, True, envMgr)
 
             ' Index i follows the order in which ParameterInfo adds parameters: 0 input, 1 output,
             ' 2 snap type, 3 radius. Reordering ParameterInfo breaks these branches and the
@@ -172,12 +172,12 @@ Public Class ET_GPSplitPolylinesBasic
             For i = 0 To m_paramvalues.Count - 1
                 Dim param = CType(m_paramvalues.Element(i), IGPParameter)
                 Dim gpValue1 As IGPParameter = CType(paramvalues.Element(i), IGPParameter)
-                m_value = m_gpUtilities3.UnpackGPValue(gpValue1)
+                m_value = m_gpUtilities.UnpackGPValue(gpValue1)
                 Dim pMessage As IGPMessage = pMessages.GetMessage(i)
 
                 If Not m_value.IsEmpty Then
                     If i = 0 Then
-                        If m_gpUtilities3.Exists(m_value) Then
+                        If m_gpUtilities.Exists(m_value) Then
                             Dim sPath As String = m_value.GetAsText()
                             If sPath.Contains(("<Dataset>")) Then sPath = PathHelper.GetGdbPath(sPath)
 
@@ -196,8 +196,8 @@ Public Class ET_GPSplitPolylinesBasic
 
                             Case Else
                                 Dim pGPValue As IGPParameter = CType(paramvalues.Element(0), IGPParameter)
-                                Dim pActualValue As IGPValue = m_gpUtilities3.UnpackGPValue(pGPValue)
-                                Dim deTable As IDETable = m_gpUtilities3.DecodeDETable(pActualValue)
+                                Dim pActualValue As IGPValue = m_gpUtilities.UnpackGPValue(pGPValue)
+                                Dim deTable As IDETable = m_gpUtilities.DecodeDETable(pActualValue)
 
                                 ' If the input cannot be decoded, validation returns at this
                                 ' point, so parameters 2 and 3 are not checked on this pass.
@@ -251,7 +251,7 @@ Public Class ET_GPSplitPolylinesBasic
                                 deTable = CType(outFC, IDETable)
                                 deTable.Fields = outFieldsEdit
                                 Dim gpValue As IGPValue = CType(deTable, IGPValue)
-                                m_gpUtilities3.PackGPValue(gpValue, gpValue1)
+                                m_gpUtilities.PackGPValue(gpValue, gpValue1)
 
                         End Select
 
@@ -275,8 +275,8 @@ Public Class ET_GPSplitPolylinesBasic
 
                     ' An empty radius is an error unless the snap type is empty or NO_SNAP.
                     If i = 3 Then
-                        Dim p4th_EnteredValue As IGPValue = m_gpUtilities3.UnpackGPValue(CType(paramvalues.Element(2), IGPParameter))
-                        Dim search_Method As String = p4th_EnteredValue.GetAsText()
+                        Dim snapTypeValue As IGPValue = m_gpUtilities.UnpackGPValue(CType(paramvalues.Element(2), IGPParameter))
+                        Dim search_Method As String = snapTypeValue.GetAsText()
                         If search_Method <> String.Empty And (search_Method <> "NO_SNAP") Then
                             pMessages.ReplaceError(i, 2, (param.DisplayName + (" must be set ")))
 
@@ -308,21 +308,21 @@ Public Class ET_GPSplitPolylinesBasic
             m_value = param.Value
             ' Values passed as variables, for example in a model, are unpacked to the underlying
             ' value before decoding.
-            If TypeOf m_value Is IGPVariable Then m_value = m_gpUtilities3.UnpackGPValue(m_value)
+            If TypeOf m_value Is IGPVariable Then m_value = m_gpUtilities.UnpackGPValue(m_value)
 
-            m_gpUtilities3.DecodeFeatureLayer(m_value, pInFc, Nothing)
+            m_gpUtilities.DecodeFeatureLayer(m_value, pInFc, Nothing)
 
             param = CType(m_paramvalues.Element(1), IGPParameter)
             m_value = param.Value
-            If TypeOf m_value Is IGPVariable Then m_value = m_gpUtilities3.UnpackGPValue(m_value)
+            If TypeOf m_value Is IGPVariable Then m_value = m_gpUtilities.UnpackGPValue(m_value)
             Dim outPath As String = m_value.GetAsText()
             Dim pGPGeoProcessor As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' With overwrite enabled, an existing output is deleted before the split runs, and
             ' only a warning is issued.
-            If m_gpUtilities3.Exists(m_value) = True Then
+            If m_gpUtilities.Exists(m_value) = True Then
                 If pGPGeoProcessor.OverwriteOutput = True Then
                     message.AddWarning(outPath + " Already exists")
-                    m_gpUtilities3.Delete(m_value)
+                    m_gpUtilities.Delete(m_value)
                 Else
                     message.AddError(2, outPath + "already exists and overwrite Output is Not Enabled ")
                     Exit Sub
@@ -330,14 +330,14 @@ Public Class ET_GPSplitPolylinesBasic
             End If
             param = CType(m_paramvalues.Element(2), IGPParameter)
             m_value = param.Value
-            If TypeOf m_value Is IGPVariable Then m_value = m_gpUtilities3.UnpackGPValue(m_value)
+            If TypeOf m_value Is IGPVariable Then m_value = m_gpUtilities.UnpackGPValue(m_value)
             Dim Snap_Type As String = m_value.GetAsText()
 
 
             param = CType(m_paramvalues.Element(3), IGPParameter)
 
             m_value = param.Value
-            If TypeOf m_value Is IGPVariable Then m_value = m_gpUtilities3.UnpackGPValue(m_value)
+            If TypeOf m_value Is IGPVariable Then m_value = m_gpUtilities.UnpackGPValue(m_value)
             ' Execute repeats the radius rules. An empty or non-numeric radius is allowed only
             ' with NO_SNAP and becomes 0. For example, END with an empty radius stops with an
             ' error, while NO_SNAP with an empty radius runs with dx = 0.
