@@ -10,19 +10,19 @@ Public Class Crc32Hash
     ''' CBF43926, returned as bytes 26 39 F4 CB.
     ''' </summary>
     Const DefaultPolynomial As Integer = &HEDB88320
-    Private CKPTable() As Integer
+    Private CrcTable() As Integer
     Private CheckSum As Integer = &HFFFFFFFF
-    Private CKPPolynomial As Integer
+    Private CrcPolynomial As Integer
 
     Sub New()
         HashSizeValue = 32
-        CKPPolynomial = DefaultPolynomial
+        CrcPolynomial = DefaultPolynomial
         Initialize()
     End Sub
 
     Sub New(ByVal Polynomial As Integer)
         HashSizeValue = 32
-        CKPPolynomial = Polynomial
+        CrcPolynomial = Polynomial
         Initialize()
     End Sub
 
@@ -33,7 +33,7 @@ Public Class Crc32Hash
             ' Clearing the low byte makes the division by &H100 exact. Masking with &HFFFFFF then
             ' drops the sign bits, giving a logical right shift by 8 on a signed Integer.
             CheckSum = (CheckSum And &HFFFFFF00) \ &H100 And &HFFFFFF
-            CheckSum = CheckSum Xor CKPTable(index)
+            CheckSum = CheckSum Xor CrcTable(index)
         Next
     End Sub
 
@@ -41,9 +41,9 @@ Public Class Crc32Hash
         Dim hash(3) As Byte
         ' Final inversion. Empty input leaves CheckSum at all ones, so the result is four zero
         ' bytes.
-        Dim AllOnes As Integer = Not (CheckSum)
+        Dim Inverted As Integer = Not (CheckSum)
         ' BitConverter uses machine byte order, which is little-endian on x86.
-        hash = System.BitConverter.GetBytes(AllOnes)
+        hash = System.BitConverter.GetBytes(Inverted)
         Return hash
     End Function
 
@@ -54,11 +54,11 @@ Public Class Crc32Hash
         CheckSum = &HFFFFFFFF
         ' Get ready for the next hash computation
         ' Build a cyclic redundancy check lookup table.
-        CKPTable = CKPTableInit(CKPPolynomial)
+        CrcTable = CrcTableInit(CrcPolynomial)
     End Sub
 
-    Private Shared Function CKPTableInit(ByVal Polynomial As Integer) As Integer()
-        Dim CKPTable(&HFF) As Integer
+    Private Shared Function CrcTableInit(ByVal Polynomial As Integer) As Integer()
+        Dim CrcTable(&HFF) As Integer
         Dim value As Integer
 
         For i As Integer = 0 To &HFF
@@ -73,9 +73,9 @@ Public Class Crc32Hash
                     value = Convert.ToInt32((value And &HFFFFFFFE) \ 2L And &H7FFFFFFFL)
                 End If
             Next
-            CKPTable(i) = value
+            CrcTable(i) = value
         Next
-        Return CKPTable
+        Return CrcTable
     End Function
 #End Region
 End Class

@@ -112,7 +112,7 @@ Public NotInheritable Class ETGWAlternative : Inherits BaseCommand
   End Sub
 
   Public Overrides Sub OnClick()
-    Dim ETHL As AlternativeForm
+    Dim frm As AlternativeForm
 
     Try
       Dim pEditor As IEditor = GeoHelpers.GetActiveEditor()
@@ -122,10 +122,10 @@ Public NotInheritable Class ETGWAlternative : Inherits BaseCommand
         MsgBox("Close the edit session to run this tool")
         Exit Sub
       End If
-      ETHL = New AlternativeForm
-      If Not ETHL Is Nothing And ETHL.Disposing = False Then
-        ETHL.ShowDialog()
-        ETHL.Dispose()
+      frm = New AlternativeForm
+      If Not frm Is Nothing And frm.Disposing = False Then
+        frm.ShowDialog()
+        frm.Dispose()
       End If
     Catch ex As Exception
       Dim retval As MsgBoxResult

@@ -8,7 +8,7 @@ Public Class FeaturesToEHPolygonsWizard
 
 #Region "My variables"
     Dim m_pOutpuFeatureclassName As AppState.ClassInfo
-    Dim ET1 As GeoWizardsInterop.WGTEGeneralFRClass
+    Dim WGTEGeneralFR As GeoWizardsInterop.WGTEGeneralFRClass
     Dim sFun As String
 #End Region
 
@@ -62,7 +62,7 @@ Public Class FeaturesToEHPolygonsWizard
         End If
 
         'Create the instance of the class WGTEGeneralFR
-        ET1 = New GeoWizardsInterop.WGTEGeneralFRClass
+        WGTEGeneralFR = New GeoWizardsInterop.WGTEGeneralFRClass
 
         If sFun = EmbeddedResources.GetString(73049) Then
             Me.OrientationGroup.Visible = False
@@ -208,9 +208,9 @@ Public Class FeaturesToEHPolygonsWizard
         ' Only the fix-geometry mode uses ET_FixGeometryRun. Every other mode, including the three
         ' ET4 variants, is handed to ET_FeaturesToEHPolygonRun as sMode.
         If sFun = EmbeddedResources.GetString(72077) Then
-            ok = ET1.ET_FixGeometryRun(strLayer, outFile, sVerboseMode, pMap, strCallback)
+            ok = WGTEGeneralFR.ET_FixGeometryRun(strLayer, outFile, sVerboseMode, pMap, strCallback)
         Else
-            ok = ET1.ET_FeaturesToEHPolygonRun(strLayer, outFile, EmbeddedResources.GetString(51940), sMode, sVerboseMode, pMap, strCallback)
+            ok = WGTEGeneralFR.ET_FeaturesToEHPolygonRun(strLayer, outFile, EmbeddedResources.GetString(51940), sMode, sVerboseMode, pMap, strCallback)
         End If
 
         If ok Then

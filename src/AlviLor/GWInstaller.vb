@@ -24,7 +24,7 @@ Namespace AlviLor
 		myRegistrationServices.RegisterAssembly(Me.GetType.Assembly, AssemblyRegistrationFlags.SetCodeBase)
 
 		Dim installationLocation As String
-		Dim ESRIInstalllation As String
+		Dim registrationTool As String
 		Dim Esricode As String
 
         Dim EsriVersion As String = GeoHelpers.esriVersion()
@@ -34,9 +34,9 @@ Namespace AlviLor
         ' One detected version gets a fixed tool path; any other builds the path from the version
         ' string. Uninstall repeats this choice, so keep both in step.
         If EsriVersion = EmbeddedResources.GetString(54551) Then
-            ESRIInstalllation = EmbeddedResources.GetString(125871)
+            registrationTool = EmbeddedResources.GetString(125871)
         Else
-            ESRIInstalllation = EsriVersion + EmbeddedResources.GetString(125982)
+            registrationTool = EsriVersion + EmbeddedResources.GetString(125982)
 
         End If
         installationLocation = Me.GetType.Assembly.Location
@@ -44,7 +44,7 @@ Namespace AlviLor
         ' This must match the Uninstall arguments except for gh(126048), which Uninstall replaces
         ' with gh(126059).
         Dim myArguments As String = EmbeddedResources.GetString(126019) + Esricode + EmbeddedResources.GetString(126048) + argument + EmbeddedResources.GetString(48671)
-        Using Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(ESRIInstalllation, myArguments)
+        Using Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(registrationTool, myArguments)
             Process.WaitForExit()
         End Using
 
@@ -59,7 +59,7 @@ Namespace AlviLor
 		Dim isSuccessful As Boolean = myRegistrationServices.UnregisterAssembly(Me.GetType.Assembly)
 
 		Dim installationLocation As String
-		Dim ESRIInstalllation As String
+		Dim registrationTool As String
 		Dim myArguments As String
 		Dim Esricode As String
 
@@ -67,15 +67,15 @@ Namespace AlviLor
 		Esricode = Left(GeoHelpers.ESRIcode(), 4)
 
         If EsriVersion = EmbeddedResources.GetString(54551) Then
-            ESRIInstalllation = EmbeddedResources.GetString(125871)
+            registrationTool = EmbeddedResources.GetString(125871)
         Else
-            ESRIInstalllation = EsriVersion + EmbeddedResources.GetString(125982)
+            registrationTool = EsriVersion + EmbeddedResources.GetString(125982)
 
         End If
 		installationLocation = Me.GetType.Assembly.Location
 		Dim argument As String = installationLocation
         myArguments = EmbeddedResources.GetString(126019) + Esricode + EmbeddedResources.GetString(126059) + argument + EmbeddedResources.GetString(48671)
-		Using Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(ESRIInstalllation, myArguments)
+		Using Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(registrationTool, myArguments)
 			Process.WaitForExit()
 		End Using
     End Sub
