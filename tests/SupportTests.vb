@@ -65,7 +65,7 @@ Public Class SupportTests
         line.AddPoint(New Point With {.X = 10, .Y = 0})
         Dim message As String = ""
         ' One decimal leaves eleven positions, so eleven points take each of them once.
-        Dim points = SpatialTools2.ET_PolylineRandomPoints(CType(line, IPolyline), 11, message, 1)
+        Dim points = SpatialTools.ET_PolylineRandomPoints(CType(line, IPolyline), 11, message, 1)
         Assert.Equal(Enumerable.Range(0, 11).Select(Function(i) i / 10), points.Keys.OrderBy(Function(d) d))
         Assert.Equal(3.0, points(0.3).X, 6)
     End Sub

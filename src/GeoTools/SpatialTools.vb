@@ -8,7 +8,7 @@ Imports System.Runtime.InteropServices
 Imports GeoWizardsInterop
 
 Namespace GeoTools
-Module SpatialTools
+Partial Module SpatialTools
     ''' <summary>
     ''' Scatters random points inside each polygon of pInFC into a new point class and returns that
     ''' class. It returns Nothing on bad input, the license limit, a cancel or an error. The count
@@ -237,7 +237,7 @@ Module SpatialTools
                             ' The helper reports problems through sMessageLong. It is cleared
                             ' before each call so that a message from one polygon is not carried
                             ' over to the next.
-                            Dim pPointColl As IPointCollection = SpatialTools2.ET_PolygonRandomPoints(pFeaturePolygon, lNumberPoints, sMessageLong, iPrecision, dMinDistanceFromBoundary)
+                            Dim pPointColl As IPointCollection = SpatialTools.ET_PolygonRandomPoints(pFeaturePolygon, lNumberPoints, sMessageLong, iPrecision, dMinDistanceFromBoundary)
 
 
                             If sMessageLong <> "" Then
@@ -519,7 +519,7 @@ Module SpatialTools
 
                             sMessageLong = ""
                             lStep = 63
-                            Dim pPoints As Dictionary(Of Double, IPoint) = SpatialTools2.ET_PolylineRandomPoints(pFeaturePolyline, lNumberPoints, sMessageLong, iPrecision, dMinDistanceFromStartEnd)
+                            Dim pPoints As Dictionary(Of Double, IPoint) = SpatialTools.ET_PolylineRandomPoints(pFeaturePolyline, lNumberPoints, sMessageLong, iPrecision, dMinDistanceFromStartEnd)
 
 
                             If sMessageLong <> "" Then
@@ -745,7 +745,7 @@ Module SpatialTools
             Dim dictDist As Dictionary(Of Integer, IFeature)
             ' Closest features are found in one pass before the output class exists, keyed by
             ' input OID. A Nothing result stops the run before anything is written.
-            dictDist = SpatialTools2.ET_ClosestDistanceBasic(pInFC, pDistFC, sOutFName, searchTol, sDistField, sSearchField)
+            dictDist = SpatialTools.ET_ClosestDistanceBasic(pInFC, pDistFC, sOutFName, searchTol, sDistField, sSearchField)
             If dictDist Is Nothing Then
                 Call InputDialogs.ShowMessage(EmbeddedResources.GetString(58356), EmbeddedResources.GetString(57979), False)
                 ET_ClosestFeatureDistance = Nothing

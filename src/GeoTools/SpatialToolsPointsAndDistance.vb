@@ -18,7 +18,7 @@ Imports AlviLor
 Imports GeoWizardsInterop
 
 Namespace GeoTools
-Partial Module SpatialTools2
+Partial Module SpatialTools
 
 #Region "ET Tools - Create Random Point Functions"
 
