@@ -297,14 +297,14 @@ Partial Module SpatialTools
         Dim pFCs As IFeatureClass = Nothing
         Dim pFeatIn As IFeature
         Dim pFeatDist As IFeature
-        Dim bEnablePoint As Boolean
-        Dim dct_dRlID As Dictionary(Of Integer, Double)
-        Dim bLsd As Boolean
-        Dim pG0 As ISpatialReference
-        Dim pG1 As ISpatialReference
-        Dim sFMCl As String
-        Dim cHdl1 As Integer
-        Dim cHdl2 As Integer
+        Dim bDistFound As Boolean
+        Dim dct_MinDist As Dictionary(Of Integer, Double)
+        Dim bLinesToPolygons As Boolean
+        Dim pInSR As ISpatialReference
+        Dim pDistSR As ISpatialReference
+        Dim sWorkspaceType As String
+        Dim iInIDField As Integer
+        Dim iDistIDField As Integer
         Dim dct_FeatPntIn As Dictionary(Of Integer, IGeometry)
         Dim dct_FeatPntDist As Dictionary(Of Integer, IFeature)
         Dim dct_Result As Dictionary(Of Integer, IFeature)
@@ -312,66 +312,66 @@ Partial Module SpatialTools
         Dim cStep As Integer
         Dim i As Integer
         Dim pGeomIn As IGeometry
-        Dim sFCPath3 As String
-        Dim sFCPath4 As String
+        Dim sInFCPath As String
+        Dim sDistFCPath As String
         Dim sDescStep As String
-        Dim sFC2W As String
-        Dim sENQFN2 As String
+        Dim sJoinFCName As String
+        Dim sEnterpriseGDBPath As String
         Dim dMinDist As Double
         Dim bRet As Boolean
-        Dim WizardFr As WGTEGeneralFRClass
+        Dim pETGWGeneralExt As WGTEGeneralFRClass
 
         Try
 
-            sFCPath3 = GeoHelpers.GetFeatureClassPath(pInFC)
-            sFCPath4 = GeoHelpers.GetFeatureClassPath(pDistFC)
+            sInFCPath = GeoHelpers.GetFeatureClassPath(pInFC)
+            sDistFCPath = GeoHelpers.GetFeatureClassPath(pDistFC)
 
             dct_FeatPntIn = New Dictionary(Of Integer, IGeometry)
             dct_FeatPntDist = New Dictionary(Of Integer, IFeature)
 
-            Dim pGDSin As ESRI.ArcGIS.Geodatabase.IGeoDataset = CType(pInFC, ESRI.ArcGIS.Geodatabase.IGeoDataset) : pG0 = pGDSin.SpatialReference
-            Dim pGDSDist As ESRI.ArcGIS.Geodatabase.IGeoDataset = CType(pDistFC, ESRI.ArcGIS.Geodatabase.IGeoDataset) : pG1 = pGDSDist.SpatialReference
+            Dim pGDSin As ESRI.ArcGIS.Geodatabase.IGeoDataset = CType(pInFC, ESRI.ArcGIS.Geodatabase.IGeoDataset) : pInSR = pGDSin.SpatialReference
+            Dim pGDSDist As ESRI.ArcGIS.Geodatabase.IGeoDataset = CType(pDistFC, ESRI.ArcGIS.Geodatabase.IGeoDataset) : pDistSR = pGDSDist.SpatialReference
 
             sDescStep = sDesc & EmbeddedResources.GetString(59228)
             ' Fills dct_FeatPntIn with ID to geometry. The ID field name passed here is read back
-            ' after the join through cHdl1.
-            pFCOut = WorkspaceHelpers.ET_CreateSimpleFeatureClass(pInFC, sOutFName, EmbeddedResources.GetString(45586), pG0, EmbeddedResources.GetString(59259), Nothing, dct_FeatPntIn, Nothing, sTit, sDescStep, False, False)
+            ' after the join through iInIDField.
+            pFCOut = WorkspaceHelpers.ET_CreateSimpleFeatureClass(pInFC, sOutFName, EmbeddedResources.GetString(45586), pInSR, EmbeddedResources.GetString(59259), Nothing, dct_FeatPntIn, Nothing, sTit, sDescStep, False, False)
             If pFCOut Is Nothing Then
                 ET_ClosestDistanceBasic = Nothing
                 Exit Function
             End If
 
             sDescStep = sDesc & EmbeddedResources.GetString(59270)
-            ' The distance layer is given pG0, the input layer's spatial reference, not its own
-            ' pG1. dct_FeatPntDist is filled for the lookups through cHdl2.
-            pFCT = WorkspaceHelpers.ET_CreateSimpleFeatureClass(pDistFC, sOutFName, EmbeddedResources.GetString(45586), pG0, EmbeddedResources.GetString(59301), Nothing, Nothing, dct_FeatPntDist, sTit, sDescStep, False, False)
+            ' The distance layer is given pInSR, the input layer's spatial reference, not its own
+            ' pDistSR. dct_FeatPntDist is filled for the lookups through iDistIDField.
+            pFCT = WorkspaceHelpers.ET_CreateSimpleFeatureClass(pDistFC, sOutFName, EmbeddedResources.GetString(45586), pInSR, EmbeddedResources.GetString(59301), Nothing, Nothing, dct_FeatPntDist, sTit, sDescStep, False, False)
             If pFCT Is Nothing Then
                 ET_ClosestDistanceBasic = Nothing
                 Exit Function
             End If
 
             sDescStep = sDesc & EmbeddedResources.GetString(59312)
-            sENQFN2 = WorkspaceHelpers.GetEnterpriseGDBPath(sOutFName)
-            sFC2W = WorkspaceHelpers.GetQualifiedName(sENQFN2, sOutFName)
-            bLsd = False
+            sEnterpriseGDBPath = WorkspaceHelpers.GetEnterpriseGDBPath(sOutFName)
+            sJoinFCName = WorkspaceHelpers.GetQualifiedName(sEnterpriseGDBPath, sOutFName)
+            bLinesToPolygons = False
 
-            sFMCl = GeoHelpers.GetDefaultWorkspaceType()
+            sWorkspaceType = GeoHelpers.GetDefaultWorkspaceType()
             ' The join routine used depends on the first three characters of the default workspace
             ' type. Both branches set pFCs, which is checked below.
-            Select Case (Left(sFMCl, 3) = EmbeddedResources.GetString(56753) Or Left(sFMCl, 3) = EmbeddedResources.GetString(56760))
+            Select Case (Left(sWorkspaceType, 3) = EmbeddedResources.GetString(56753) Or Left(sWorkspaceType, 3) = EmbeddedResources.GetString(56760))
                 Case (True)
-                    WizardFr = New WGTEGeneralFRClass
+                    pETGWGeneralExt = New WGTEGeneralFRClass
                     'Sometimes the user select a similar name layer and the program has problems
                     Call AppState.ClearLayerSelection()
-                    ' bLsd makes the loop below measure every joined line and polygon pair and
-                    ' keep only the nearest polygon for each line.
+                    ' bLinesToPolygons makes the loop below measure every joined line and polygon
+                    ' pair and keep only the nearest polygon for each line.
                     If pInFC.ShapeType = esriGeometryType.esriGeometryPolyline And pDistFC.ShapeType = esriGeometryType.esriGeometryPolygon Then
-                        bLsd = True
-                        pFCs = WizardFr.ET_SpatialJoin2(pFCOut, pFCT, sFC2W, EmbeddedResources.GetString(59343), _
+                        bLinesToPolygons = True
+                        pFCs = pETGWGeneralExt.ET_SpatialJoin2(pFCOut, pFCT, sJoinFCName, EmbeddedResources.GetString(59343), _
                                                         False, dSearchTol, _
                                                         "", sTit, sDescStep, EmbeddedResources.GetString(59364))
                     Else
-                        pFCs = WizardFr.ET_SpatialJoin2(pFCOut, pFCT, sFC2W, EmbeddedResources.GetString(59397), _
+                        pFCs = pETGWGeneralExt.ET_SpatialJoin2(pFCOut, pFCT, sJoinFCName, EmbeddedResources.GetString(59397), _
                                                         False, dSearchTol, _
                                                         Nothing, EmbeddedResources.GetString(214), EmbeddedResources.GetString(59412), EmbeddedResources.GetString(53169))
                     End If
@@ -379,10 +379,10 @@ Partial Module SpatialTools
                     ' A two-step dialog advanced once, so it shows half done while the join runs.
                     bRet = PolygonTools.ET_InitializeProgDialog(pProg, pStepPro, pTrkCancel, 2, 1, sTit, sDescStep, True) : pStepPro.Step()
                     If pInFC.ShapeType = esriGeometryType.esriGeometryPolyline And pDistFC.ShapeType = esriGeometryType.esriGeometryPolygon Then
-                        bLsd = True
-                        pFCs = SpatialTools.ET_SpatialJoin(pFCOut, pFCT, sFC2W, EmbeddedResources.GetString(59343), False, dSearchTol, EmbeddedResources.GetString(59364))
+                        bLinesToPolygons = True
+                        pFCs = SpatialTools.ET_SpatialJoin(pFCOut, pFCT, sJoinFCName, EmbeddedResources.GetString(59343), False, dSearchTol, EmbeddedResources.GetString(59364))
                     Else
-                        pFCs = SpatialTools.ET_SpatialJoin(pFCOut, pFCT, sFC2W, EmbeddedResources.GetString(59397), False, dSearchTol, EmbeddedResources.GetString(53169))
+                        pFCs = SpatialTools.ET_SpatialJoin(pFCOut, pFCT, sJoinFCName, EmbeddedResources.GetString(59397), False, dSearchTol, EmbeddedResources.GetString(53169))
                     End If
 
                     bRet = PolygonTools.ET_FinalizeProgDialog(pProg, pStepPro, pTrkCancel)
@@ -403,13 +403,13 @@ Partial Module SpatialTools
             pFeatCurIn = pFCs.Search(Nothing, False)
             pFeatIn = pFeatCurIn.NextFeature
 
-            dct_dRlID = New Dictionary(Of Integer, Double)
+            dct_MinDist = New Dictionary(Of Integer, Double)
 
             ' These are the ID field names given when the temporary classes were created. They
             ' link joined rows back to dct_FeatPntIn and dct_FeatPntDist.
-            cHdl1 = pFCs.FindField(EmbeddedResources.GetString(59259)) : cHdl2 = pFCs.FindField(EmbeddedResources.GetString(59301))
+            iInIDField = pFCs.FindField(EmbeddedResources.GetString(59259)) : iDistIDField = pFCs.FindField(EmbeddedResources.GetString(59301))
             dct_Result = New Dictionary(Of Integer, IFeature)
-            If bLsd = True Then
+            If bLinesToPolygons = True Then
                 While (Not pFeatIn Is Nothing)
                     If (i Mod cStep = 0) Then
                         pStepPro.Message = i & EmbeddedResources.GetString(47307) & cMax & EmbeddedResources.GetString(47316)
@@ -421,8 +421,8 @@ Partial Module SpatialTools
                             Exit While
                         End If
                     End If
-                    Dim pID1 As Integer = CInt(pFeatIn.Value(cHdl1))
-                    Dim pID2 As Integer = CInt(pFeatIn.Value(cHdl2))
+                    Dim pID1 As Integer = CInt(pFeatIn.Value(iInIDField))
+                    Dim pID2 As Integer = CInt(pFeatIn.Value(iDistIDField))
 
                     pGeomIn = dct_FeatPntIn(pID1)
                     pFeatDist = dct_FeatPntDist(pID2)
@@ -430,16 +430,16 @@ Partial Module SpatialTools
                     ' Reset for every pair so that a distance from the previous pair is never
                     ' carried over.
                     dMinDist = -2
-                    bEnablePoint = PolygonConversion.ET_GetDistHandle(pGeomIn, pFeatDist.Shape, dMinDist)
+                    bDistFound = PolygonConversion.ET_GetDistHandle(pGeomIn, pFeatDist.Shape, dMinDist)
 
                     ' Only pairs the distance call accepts are kept. A later pair replaces the
                     ' stored one only when strictly closer, so ties keep the first.
-                    If bEnablePoint = True Then
+                    If bDistFound = True Then
                         If Not dct_Result.ContainsKey(pID1) Then
                             dct_Result.Add(pID1, pFeatDist)
-                            dct_dRlID.Add(pID1, dMinDist)
-                        ElseIf dMinDist < dct_dRlID(pID1) Then
-                            dct_dRlID(pID1) = dMinDist
+                            dct_MinDist.Add(pID1, dMinDist)
+                        ElseIf dMinDist < dct_MinDist(pID1) Then
+                            dct_MinDist(pID1) = dMinDist
                             dct_Result(pID1) = pFeatDist
                         End If
                     End If
@@ -457,8 +457,8 @@ Partial Module SpatialTools
                             Exit While
                         End If
                     End If
-                    Dim pID1 As Integer = CInt(pFeatIn.Value(cHdl1))
-                    Dim pID2 As Integer = CInt(pFeatIn.Value(cHdl2))
+                    Dim pID1 As Integer = CInt(pFeatIn.Value(iInIDField))
+                    Dim pID2 As Integer = CInt(pFeatIn.Value(iDistIDField))
 
                     pGeomIn = dct_FeatPntIn(pID1)
                     pFeatDist = dct_FeatPntDist(pID2)
