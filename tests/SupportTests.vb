@@ -42,7 +42,7 @@ Public Class SupportTests
     Public Sub ReplacedOutputIsDeletedAndOthersKept()
         NewClass("out", esriGeometryType.esriGeometryPoint)
         NewClass("other", esriGeometryType.esriGeometryPoint)
-        Assert.True(AppState.findConflect(m_folder, "out", "Folder"))
+        Assert.True(AppState.FindConflict(m_folder, "out", "Folder"))
         Assert.False(File.Exists(Path.Combine(m_folder, "out.shp")))
         Assert.True(File.Exists(Path.Combine(m_folder, "other.shp")))
     End Sub

@@ -171,7 +171,7 @@ Public Class FeaturesToEHPolygonsWizard
 
         ' The output's presence is checked only when it replaces an existing class.
         If m_pOutpuFeatureclassName.classReplace = True Then
-            If Not AppState.findConflect(m_pOutpuFeatureclassName.locationPath, m_pOutpuFeatureclassName.baseName, m_pOutpuFeatureclassName.locationCategory) Then
+            If Not AppState.FindConflict(m_pOutpuFeatureclassName.locationPath, m_pOutpuFeatureclassName.baseName, m_pOutpuFeatureclassName.locationCategory) Then
                 Me.MainWizard.labDescription.Text = "Input Layer: " & m_pOutpuFeatureclassName.fullName & " not physically present. Please select another layer."
                 Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                 Me.txtResult.Text = ""

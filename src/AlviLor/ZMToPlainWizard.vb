@@ -150,10 +150,10 @@ Public Class ZMToPlainWizard
 
         sInFC = Me.cmbLay.Text
 
-        ' When classReplace is True and findConflect returns False, the run stops before any
+        ' When classReplace is True and FindConflict returns False, the run stops before any
         ' conversion, and a red message asks for an output that does not exist.
         If loc.classReplace = True Then
-            If GeoTools.AppState.findConflect(loc.locationPath, loc.baseName, loc.locationCategory) = False Then
+            If GeoTools.AppState.FindConflict(loc.locationPath, loc.baseName, loc.locationCategory) = False Then
                 Me.MainWizard.labDescription.Text = "The output dataset '" & loc.fullName & "' already exists. Please enter a dataset that does not exist."
                 Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                 Me.txtResult.Text = ""

@@ -74,7 +74,7 @@ Module AppState
     ''' replace. True when the output can now be written, False when the folder cannot be opened
     ''' or the output is still there. sCategory is always a folder of shapefiles here.
     ''' </summary>
-    Public Function findConflect(ByVal sLocationPath As String, ByVal sBaseName As String, ByVal sCategory As String) As Boolean
+    Public Function FindConflict(ByVal sLocationPath As String, ByVal sBaseName As String, ByVal sCategory As String) As Boolean
         Try
             Dim pWorkspace As ESRI.ArcGIS.Geodatabase.IWorkspace = New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(sLocationPath, 0)
             Dim pNames As ESRI.ArcGIS.Geodatabase.IWorkspace2 = CType(pWorkspace, ESRI.ArcGIS.Geodatabase.IWorkspace2)

@@ -65,7 +65,7 @@ Partial Module GeoHelpers
         Try
             ' This must match the separator FormatNumber writes, or the split below never finds
             ' it.
-            Dim delimeter As String = Text_GetDecimalSeparator()
+            Dim sDelimiter As String = Text_GetDecimalSeparator()
 
             Dim lDelim As Integer, lString As Integer, lPrecision As Integer
             Dim sPostFuzz As String, sGenFuzz As String
@@ -75,13 +75,13 @@ Partial Module GeoHelpers
             ' later.
             sGenFuzz = ET_TrimRightZeroes(FormatNumber(dFuzzy, 20))
 
-            bTest = (InStr(1, sGenFuzz, delimeter) = 0)
+            bTest = (InStr(1, sGenFuzz, sDelimiter) = 0)
             If bTest Then
                 sPostFuzz = sGenFuzz
                 sGenFuzz = "0"
             Else ' Find the 2nd number of the string
-                sPostFuzz = Split(sGenFuzz, delimeter)(0)
-                sGenFuzz = Split(sGenFuzz, delimeter)(1)
+                sPostFuzz = Split(sGenFuzz, sDelimiter)(0)
+                sGenFuzz = Split(sGenFuzz, sDelimiter)(1)
             End If
 
             If Len(sPostFuzz) > 0 Then ' Precision has been set to the default of 4, even if the user specified fuzzy

@@ -10,18 +10,18 @@ Module LineOffsetter
   ''' zero-length segment returns Nothing.
   ''' </summary>
   Public Function OffsetLine(ByVal p1 As ETPoint, ByVal p2 As ETPoint, ByVal dOffset As Double) As ETLine
-    Dim x1, x2, x3, x4, s As Double
+    Dim x1, x2, y1, y2, s As Double
 
-    x1 = p1.X : x3 = p1.Y : x2 = p2.X : x4 = p2.Y
+    x1 = p1.X : y1 = p1.Y : x2 = p2.X : y2 = p2.Y
     Try
-      s = Sqrt((x1 - x2) * (x1 - x2) + (x3 - x4) * (x3 - x4))
+      s = Sqrt((x1 - x2) * (x1 - x2) + (y1 - y2) * (y1 - y2))
 
       If s > 0 Then
         Dim x5, y5, x6, y6 As Double
-        x5 = x1 + dOffset * (x4 - x3) / s
-        y5 = x3 + dOffset * (x1 - x2) / s
-        x6 = x2 + dOffset * (x4 - x3) / s
-        y6 = x4 + dOffset * (x1 - x2) / s
+        x5 = x1 + dOffset * (y2 - y1) / s
+        y5 = y1 + dOffset * (x1 - x2) / s
+        x6 = x2 + dOffset * (y2 - y1) / s
+        y6 = y2 + dOffset * (x1 - x2) / s
         Dim pPt1 As New ETPoint
         pPt1.X = x5 : pPt1.Y = y5
         Dim pPt2 As New ETPoint

@@ -275,7 +275,7 @@ Partial Module PolygonTools
   ''' Derives centerlines of the input polygons for widths between dMin and dMax. sType is passed to
   ''' the helper as the last value.
   ''' </summary>
-  Function ETE_CreateCentelines(ByRef pInFeatureClass As IFeatureClass, _
+  Function ETE_CreateCenterlines(ByRef pInFeatureClass As IFeatureClass, _
                                 ByVal sOutFileName As String, _
                                 ByVal dMin As Double, _
                                 ByVal dMax As Double, _
