@@ -7,7 +7,7 @@ Namespace AlviLor
 Public Class FeaturesToEHPolygonsWizard
 
 #Region "My variables"
-    Dim m_pOutpuFeatureclassName As AppState.ClassInfo
+    Dim m_pOutputFeatureclassName As AppState.ClassInfo
     Dim WGTEGeneralFR As GeoWizardsInterop.WGTEGeneralFRClass
     Dim sFun As String
 #End Region
@@ -163,16 +163,16 @@ Public Class FeaturesToEHPolygonsWizard
         Dim strLayer As String = Me.cmbLay.Text
         ' Finish is enabled only after the save dialog has filled txtResult, so the output class
         ' is expected to be set by this point.
-        Dim outFile As String = m_pOutpuFeatureclassName.fullName
+        Dim outFile As String = m_pOutputFeatureclassName.fullName
 
         'Callback string
         Dim strCallback As String = String.Empty
         Dim sVerboseMode As String = EmbeddedResources.GetString(51364)
 
         ' The output's presence is checked only when it replaces an existing class.
-        If m_pOutpuFeatureclassName.classReplace = True Then
-            If Not AppState.FindConflict(m_pOutpuFeatureclassName.locationPath, m_pOutpuFeatureclassName.baseName, m_pOutpuFeatureclassName.locationCategory) Then
-                Me.MainWizard.labDescription.Text = "Input Layer: " & m_pOutpuFeatureclassName.fullName & " not physically present. Please select another layer."
+        If m_pOutputFeatureclassName.classReplace = True Then
+            If Not AppState.FindConflict(m_pOutputFeatureclassName.locationPath, m_pOutputFeatureclassName.baseName, m_pOutputFeatureclassName.locationCategory) Then
+                Me.MainWizard.labDescription.Text = "Input Layer: " & m_pOutputFeatureclassName.fullName & " not physically present. Please select another layer."
                 Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                 Me.txtResult.Text = ""
                 Exit Sub
@@ -263,8 +263,8 @@ Public Class FeaturesToEHPolygonsWizard
 
         Dim sSaveText As String = "Save result"
         ' A cancelled or failed save dialog clears txtResult, which disables Finish again.
-        If AppState.FileDlg(sSaveText, m_pOutpuFeatureclassName, Me) Then
-            Me.txtResult.Text = m_pOutpuFeatureclassName.fullName
+        If AppState.FileDlg(sSaveText, m_pOutputFeatureclassName, Me) Then
+            Me.txtResult.Text = m_pOutputFeatureclassName.fullName
         Else
             Me.txtResult.Text = String.Empty
         End If
