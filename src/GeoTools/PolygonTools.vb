@@ -95,12 +95,12 @@ Partial Module PolygonTools
         Dim nProcess As New Process
         Dim nProcId As Integer
         nProcess.StartInfo.FileName = m_etgw
-        Dim XValueInv As String = ET_FormatDoubleInvariant(dPntDens)
+        Dim PntDens As String = ET_FormatDoubleInvariant(dPntDens)
         Dim BuffDist As String = ET_FormatDoubleInvariant(dBufferDist)
         ' The files and numbers travel as one quoted, comma-separated argument in the order input,
         ' output, point density, buffer distance. The owner window handle follows the -101 switch.
         nProcess.StartInfo.Arguments = "-ThiessenPolys """ & sDGD & "," & sPolys & "," _
-                                        & XValueInv & "," & BuffDist _
+                                        & PntDens & "," & BuffDist _
                                         & """ -101 """ & owner.ToString()
         nProcess.Start()
         nProcId = nProcess.Id
